@@ -183,6 +183,23 @@ Public Class FrmOutputReport
 
 #Region "イベント"
     ''' <summary>
+    ''' フォームロードイベント
+    ''' </summary>
+    ''' <param name="sender">イベントを受信するオブジェクト</param>
+    ''' <param name="e">LoadイベントのEventArgs</param>
+    Private Sub FrmOutputReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            gClsStrings.SetTranslationForm(Me)
+            mBaseDate = Now
+            customShortTime = Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern
+            customShortTimeWithoutMin = customShortTime.Replace("mm", "00")
+            RB_Monthly.Checked = True
+        Catch ex As Exception
+        Finally
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' 月報・日報・詳細の選択イベント(月報)
     ''' </summary>
     ''' <param name="sender">イベントを受信するオブジェクト</param>

@@ -18,7 +18,7 @@ Module MdlCommon
         ''' <summary>月報</summary>
         E_MONTHLY
         ''' <summary>日報</summary>
-        E_DAYLY
+        E_DAILY
         ''' <summary>詳細</summary>
         E_DETAILED
     End Enum

@@ -205,6 +205,20 @@ Public Class FrmMakeReport
     End Sub
 
     ''' <summary>
+    ''' Runs on the report thread, so it touches no control.
+    ''' </summary>
+    Private Sub InitDateInfo()
+        Me.mStartDate = New Date(Me.mDateInfo.Year, Me.mDateInfo.Month, Me.mDateInfo.Day, Me.mTimeInfo.Hour, Me.mTimeInfo.Minute, 0)
+        If Me.mSpanUnit = E_SPAN_UNIT.E_MONTH Then
+            Me.mEndDate = Me.mStartDate.AddMonths(CInt(Me.mSpan))
+        ElseIf Me.mSpanUnit = E_SPAN_UNIT.E_DAY Then
+            Me.mEndDate = Me.mStartDate.AddDays(CDbl(Me.mSpan))
+        Else
+            Me.mEndDate = Me.mStartDate.AddHours(CDbl(Me.mSpan))
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Called from the Finally in MakeReportThread, so mThreadRunState is cleared on every path,
     ''' including exceptions. Otherwise Timer_Tick would wait forever and the form could not be
     ''' closed.
@@ -430,9 +444,9 @@ Public Class FrmMakeReport
                 End If
 
                 '積算なし、ロギング設定に従う。
-                If Me.mType = MdlMakeReport.E_REPORT_TYPE.E_MONTHLY Then
+                If Me.mType = E_REPORT_TYPE.E_MONTHLY Then
                     NewDate = NewDate.AddDays(1)
-                ElseIf Me.mType = MdlMakeReport.E_REPORT_TYPE.E_DAILY Then
+                ElseIf Me.mType = E_REPORT_TYPE.E_DAILY Then
                     NewDate = NewDate.AddHours(1)
                 Else
                     NewDate = NewDate.AddMinutes(1)

@@ -19,6 +19,10 @@ Public Class ClsMeasuringData
     Private mNumDecimalPlace As String = ""
     Private mMaximumCountValue As String = ""
     Private mValue As String = ""
+    Private mOverflowCheck As String = ""
+    Private mAcquisitionDate As String = ""
+    Private mComResult As String = ""
+    Private mRegAddr As String = ""
 #End Region
 
 #Region "プロパティ"
@@ -105,6 +109,42 @@ Public Class ClsMeasuringData
         End Get
         Set(ByVal value As String)
             Me.mValue = value
+        End Set
+    End Property
+
+    Public Property OverflowCheck() As String
+        Get
+            Return Me.mOverflowCheck
+        End Get
+        Set(ByVal value As String)
+            Me.mOverflowCheck = value
+        End Set
+    End Property
+
+    Public Property AcquisitionDate() As String
+        Get
+            Return Me.mAcquisitionDate
+        End Get
+        Set(ByVal value As String)
+            Me.mAcquisitionDate = value
+        End Set
+    End Property
+
+    Public Property ComResult() As String
+        Get
+            Return Me.mComResult
+        End Get
+        Set(ByVal value As String)
+            Me.mComResult = value
+        End Set
+    End Property
+
+    Public Property RegAddr() As String
+        Get
+            Return Me.mRegAddr
+        End Get
+        Set(ByVal value As String)
+            Me.mRegAddr = value
         End Set
     End Property
 #End Region

@@ -27,6 +27,7 @@ Imports System.Xml.Serialization
     Private mDisplayMulti As String
     Private mDisplayUnit As String
     Private mLogEnabled As String
+    Private mOverflowCheck As String
 
     ' runtime data
     Private mRegisterValue As String
@@ -40,6 +41,7 @@ Imports System.Xml.Serialization
         mDisplayMulti = ""
         mDisplayUnit = ""
         mLogEnabled = ""
+        mOverflowCheck = ""
 
         mRegisterValue = ""
     End Sub
@@ -77,6 +79,15 @@ Imports System.Xml.Serialization
         End Get
         Set(ByVal Value As String)
             mLogEnabled = Value
+        End Set
+    End Property
+
+    Public Property OverflowCheck() As String
+        Get
+            Return mOverflowCheck
+        End Get
+        Set(ByVal Value As String)
+            mOverflowCheck = Value
         End Set
     End Property
 
