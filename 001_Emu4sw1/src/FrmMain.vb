@@ -292,6 +292,7 @@ Public Class FrmMain
                     If (Not (StartConnection())) Then
                         ' The schedule is left unchanged, so a failed connection is retried after
                         ' one second for the same period.
+                        EndConnection()
                         Threading.Thread.Sleep(1000)
                         Continue While
                     End If

@@ -541,7 +541,6 @@ Public Class ClsCommTerminal
         Try
             'モードによって通信ポートの設定を変更する
             AddHandler mCommPort.ErrorReceived, AddressOf OnErrorReceived
-            mCommPort.ReceivedBytesThreshold = 1 '受信バイト数（バッファ書込み要求）
             Dim intWaitDataTime As Integer = Integer.Parse(mstrCommSendWait)
             ' This doubles as the end-of-frame gap: once at least one byte has arrived, a pause
             ' longer than this ends the reply, so it must be shorter than the overall timeout and
@@ -550,6 +549,7 @@ Public Class ClsCommTerminal
 
             mCommPort.Handshake = IO.Ports.Handshake.None '未設定
             mCommPort.DtrEnable = True                    'DTRを直ぐに排出する
+            mCommPort.ReceivedBytesThreshold = 1 '受信バイト数（バッファ書込み要求）
         Catch ex As Exception
         End Try
     End Sub
