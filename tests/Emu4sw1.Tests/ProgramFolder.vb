@@ -17,12 +17,16 @@ Friend Module ProgramFolder
         End Get
     End Property
 
+    ''' <summary>A single-circuit meter: voltage scaled by the point, energy by the multiplier register 200.</summary>
     Friend Const C_MODEL_0001 As String = _
-        "<ModelInfo UnitType=""0""><ProductName>Power meter</ProductName><ModelName>PM-1</ModelName><MultiplierItems />" & _
+        "<ModelInfo><ProductName>Power meter</ProductName><ModelName>PM-1</ModelName>" & _
+        "<MultiplierItems><Item id=""1""><RegisterAddress>200</RegisterAddress></Item></MultiplierItems>" & _
         "<ConfigItems><Item id=""1""><SubItem id=""1""><Name>Mode</Name><RegisterAddress>10</RegisterAddress><RegisterLength>1</RegisterLength>" & _
         "<SetType>0</SetType><DefaultValue>0</DefaultValue><Unit /><ListItems><ListItem id=""1""><Display>Normal</Display><Value>0</Value>" & _
         "</ListItem></ListItems></SubItem></Item></ConfigItems><MeasureItems><Item id=""1""><Name>Voltage</Name><RegisterAddress>100</RegisterAddress>" & _
-        "<RegisterLength>1</RegisterLength><MeasureType>0</MeasureType><Unit>V</Unit><MultiplierId>0</MultiplierId></Item></MeasureItems></ModelInfo>"
+        "<RegisterLength>1</RegisterLength><MeasureType>0</MeasureType><Unit>V</Unit><MultiplierId>0</MultiplierId></Item>" & _
+        "<Item id=""2""><Name>Energy</Name><RegisterAddress>102</RegisterAddress><RegisterLength>2</RegisterLength><MeasureType>1</MeasureType>" & _
+        "<Unit>kWh</Unit><MultiplierId>1</MultiplierId><MaximumCountValue>99999999</MaximumCountValue></Item></MeasureItems></ModelInfo>"
 
     ''' <summary>Writes Language.set, a configuration and one model, and makes the folder current.</summary>
     Friend Sub Prepare(ByVal strConfigXml As String)
