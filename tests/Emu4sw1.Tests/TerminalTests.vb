@@ -4,11 +4,11 @@
 ''' </summary>
 Public Class TerminalTests
 
-    Private Const C_REGISTERS As String = "1 100 2305" & vbLf & "1 101 -5" & vbLf & "1 102 -2" & vbLf & "1 103 1234" & vbLf & _
+    Friend Const C_REGISTERS As String = "1 100 2305" & vbLf & "1 101 -5" & vbLf & "1 102 -2" & vbLf & "1 103 1234" & vbLf & _
         "2 100 1234" & vbLf & "2 102 0" & vbLf & "2 103 5000" & vbLf & "2 200 -2" & vbLf
 
     ''' <summary>Meter A (model 0000, slave 1), Meter B (slave 3, not on the line), Meter C (model 0001, slave 2).</summary>
-    Private Shared ReadOnly C_TERMINALS As String = _
+    Friend Shared ReadOnly C_TERMINALS As String = _
         "<Terminal id=""1""><Name>Meter A</Name><SlaveAddress>1</SlaveAddress><ModelCode>0000</ModelCode><Points>" & _
         "<Point id=""1""><Name>Voltage A</Name><MeasureItemId>0</MeasureItemId><RegisterAddress>100</RegisterAddress><RegisterLength>1</RegisterLength>" & _
         "<MeasureType>0</MeasureType><Unit>V</Unit><Multiplier>0.1</Multiplier><NumDecimalPlace>1</NumDecimalPlace></Point></Points></Terminal>" & _
@@ -18,7 +18,7 @@ Public Class TerminalTests
         "<Terminal id=""3""><Name>Meter C</Name><SlaveAddress>2</SlaveAddress><ModelCode>0001</ModelCode><Points>" & _
         "<Point id=""3""><Name>Energy C</Name><MeasureItemId>2</MeasureItemId><CircuitNo></CircuitNo></Point></Points></Terminal>"
 
-    Private Shared Sub PrepareTerminals()
+    Friend Shared Sub PrepareTerminals()
         ProgramFolder.Prepare(ProgramFolder.Config("1", C_TERMINALS))
         If Directory.Exists(Path.Combine(ProgramFolder.Dir, "LogData")) Then Directory.Delete(Path.Combine(ProgramFolder.Dir, "LogData"), True)
         File.Delete(Path.Combine(ProgramFolder.Dir, "LastResult.csv"))
