@@ -181,6 +181,8 @@ Public Class ClsModelInfo
             Dim astrPath() As String = Directory.GetFiles(strFolderName, _
                                                           "*.xml", _
                                                           SearchOption.TopDirectoryOnly)
+            ' Read in name order, as Windows lists them, so a main model comes before its sub-unit models.
+            Array.Sort(astrPath, StringComparer.OrdinalIgnoreCase)
 
             If (0 <> astrPath.Length) Then
                 For i As Integer = 0 To astrPath.Length - 1 Step 1

@@ -70,7 +70,7 @@ Public Class FrmComSet
 
         Try
             ' 利用可能なシリアルポート名の配列を取得
-            lstCom = System.IO.Ports.SerialPort.GetPortNames()
+            lstCom = Array.FindAll(System.IO.Ports.SerialPort.GetPortNames(), Function(strName) System.Text.RegularExpressions.Regex.IsMatch(strName, "^COM[0-9]+$"))
 
             Dim kvp As DictionaryEntry
 

@@ -364,8 +364,9 @@ Public Class FrmTerminalRegistration
 
 
             ' The unit type is read before the name check, so a main unit with no stored name
-            ' still gets its three sub-unit rows.
-            For Each dr As DataGridViewRow In dgv.Rows
+            ' still gets its three sub-unit rows. The rows are walked by index up to the current
+            ' count, so the sub-unit rows inserted on the way are visited too.
+            For Each dr As DataGridViewRow In Enumerable.Range(0, Integer.MaxValue).TakeWhile(Function(i) i < dgv.Rows.Count).Select(Function(i) dgv.Rows(i))
 
                 ' 端末IDの取得
                 termId = GetCellString(dr.HeaderCell.Value)
