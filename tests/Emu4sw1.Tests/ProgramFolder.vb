@@ -71,6 +71,7 @@ Friend Class FormDriver
 
     Public Sub New(ByVal answer As Action(Of Form))
         mAnswer = answer
+        mSeen.AddRange(Application.OpenForms.Cast(Of Form))
         mTimer.Start()
     End Sub
 

@@ -1,0 +1,123 @@
+''' <summary>G4 communication settings, G5 terminal registration, and the checks they rest on.</summary>
+Public Class SettingsTests
+
+    Private Shared ReadOnly Property ConfigFile As String
+        Get
+            Return Path.Combine(ProgramFolder.Dir, "ConfigInfo.xml")
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub CommunicationSettingsOfferComPortsAndAreSaved()
+        ProgramFolder.Prepare(ProgramFolder.Config("3", ""))
+        ProgramFolder.RunStartup()
+        gblnSetteiEndFlg = False
+        Using frm As New FrmComSet()
+            frm.Show()
+            Dim driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.No)
+            Assert.Equal({"COM1"}, frm.cboPort.Items.Cast(Of DictionaryEntry).Select(Function(d) CStr(d.Key)))
+            frm.cboBoudRate.SelectedValue = 9600
+
+            frm.btnClose.PerformClick()
+            Application.DoEvents()
+            Assert.Equal({gClsStrings.GetStrings("ID0602008")}, driver.Texts)
+            Assert.True(frm.Visible)
+
+            frm.btnSet.PerformClick()
+            frm.btnClose.PerformClick()
+            Assert.False(frm.Visible)
+            Assert.Single(driver.Texts)
+            driver.Dispose()
+        End Using
+
+        Assert.True(gblnSetteiEndFlg)
+        Dim clsSaved As New ClsConfigInfo()
+        Assert.True(clsSaved.ReadFileData(ConfigFile))
+        Assert.Equal({"1", "9600"}, {clsSaved.CommPortNo, clsSaved.CommBaudrate})
+    End Sub
+
+    Private Shared Sub SetRow(ByVal frm As FrmTerminalRegistration, ByVal intRow As Integer, ByVal strName As String, ByVal strSlave As String, ByVal strModel As String)
+        frm.dgvList.Rows(intRow).Cells(0).Value = strName
+        frm.dgvList.Rows(intRow).Cells(1).Value = strSlave
+        frm.dgvList.Rows(intRow).Cells(3).Value = strModel
+        ' The circuits that choosing a single-circuit model writes (Mono's grid opens no combo box
+        ' editor from code).
+        frm.dgvList.Rows(intRow).Cells(2).Value = "-"
+    End Sub
+
+    <Fact>
+    Public Sub TerminalsAreRegisteredAfterAskingToWipeLogData()
+        ProgramFolder.Prepare(ProgramFolder.Config("1", ""))
+        ProgramFolder.RunStartup()
+        Dim strLog As String = Path.Combine(ProgramFolder.Dir, "LogData", "1HOUR", "H261201.csv")
+        Directory.CreateDirectory(Path.GetDirectoryName(strLog))
+        File.WriteAllText(strLog, "x")
+        ' The main window runs the acquisition worker that registration stops and restarts.
+        Emu4sw1.My.MyProject.Forms.FrmMain.Show()
+
+        Using frm As New FrmTerminalRegistration()
+            frm.Show()
+            SetRow(frm, 0, "Meter A", "1", "0001")
+            SetRow(frm, 1, "Meter B", "2", "0000")
+            Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.No)
+                frm.btnEntry.PerformClick()
+                Assert.Equal({gClsStrings.GetStrings("ID0702006")}, driver.Texts)
+            End Using
+            frm.Close()
+        End Using
+        Emu4sw1.My.MyProject.Forms.FrmMain.Close()
+        Emu4sw1.My.MyProject.Forms.FrmMain = Nothing
+
+        Assert.False(File.Exists(strLog))
+        Dim clsSaved As New ClsConfigInfo()
+        Assert.True(clsSaved.ReadFileData(ConfigFile))
+        Assert.Equal({"1", "2"}, clsSaved.GetTerminalIdList().Cast(Of String))
+        Assert.Equal({"Meter A", "1", "0001"}, clsSaved.GetTerminal("1", "").Cast(Of String).Take(3))
+        Assert.Equal({"Meter B", "2", "0000"}, clsSaved.GetTerminal("2", "").Cast(Of String).Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub WrongTerminalEntriesAreRefused()
+        ProgramFolder.Prepare(ProgramFolder.Config("1", ""))
+        ProgramFolder.RunStartup()
+        Dim strBefore As String = File.ReadAllText(ConfigFile)
+        Using frm As New FrmTerminalRegistration()
+            frm.Show()
+            Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
+                SetRow(frm, 0, "", "1", "0000")
+                frm.btnEntry.PerformClick()
+                SetRow(frm, 0, "Meter A", "1", "0000")
+                SetRow(frm, 1, "Meter A", "2", "0000")
+                frm.btnEntry.PerformClick()
+                Assert.Equal({gClsStrings.GetStrings("ID0702005"), gClsStrings.GetStrings("ID0702005")}, driver.Texts)
+            End Using
+
+            For Each strSlave As String In {"0", "256"}
+                frm.dgvList.CurrentCell = frm.dgvList.Rows(1).Cells(1)
+                frm.dgvList.BeginEdit(True)
+                frm.dgvList.EditingControl.Text = strSlave
+                frm.dgvList.CurrentCell = frm.dgvList.Rows(1).Cells(0)
+                Assert.Equal("2", frm.dgvList.Rows(1).Cells(1).Value)
+            Next
+            frm.Close()
+        End Using
+        Assert.Equal(strBefore, File.ReadAllText(ConfigFile))
+    End Sub
+
+    <Fact>
+    Public Sub MultiCircuitTerminalGetsSubUnitRowsAndTheRowsAfterItAreShown()
+        ProgramFolder.Prepare(ProgramFolder.Config("1", _
+            "<Terminal id=""1""><Name>Main</Name><SlaveAddress>1</SlaveAddress><ModelCode>0002</ModelCode><Points /></Terminal>" & _
+            "<Terminal id=""2""><Name>Meter B</Name><SlaveAddress>2</SlaveAddress><ModelCode>0000</ModelCode><Points /></Terminal>"))
+        File.WriteAllText(Path.Combine(ProgramFolder.Dir, "Language", "0409", "Models", "0002.xml"), ProgramFolder.C_MODEL_0001.Replace("<ModelInfo>", "<ModelInfo UnitType=""0"">"))
+        ProgramFolder.RunStartup()
+        Using frm As New FrmTerminalRegistration()
+            frm.Show()
+            Assert.Equal({"1", "1-1", "1-2", "1-3", "2"}, frm.dgvList.Rows.Cast(Of DataGridViewRow).Take(5).Select(Function(r) CStr(r.HeaderCell.Value)))
+            Assert.Equal("Main", frm.dgvList.Rows(0).Cells(0).Value)
+            Assert.Equal("Meter B", frm.dgvList.Rows(4).Cells(0).Value)
+            frm.Close()
+        End Using
+    End Sub
+
+End Class
