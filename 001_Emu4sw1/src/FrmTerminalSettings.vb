@@ -1693,7 +1693,7 @@ Public Class FrmTerminalSettings
     ''' <param name="value">タイプヌルを挟む場合、オブジェクトタイプの引数</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function GetCellString(ByRef value As Object) As String
+    Private Function GetCellString(ByVal value As Object) As String
         ' Nothing and DBNull both become "", which is what the empty-cell checks rely on.
         If value Is Nothing OrElse TypeOf (value) Is DBNull Then
             Return ""

@@ -59,7 +59,7 @@ End Module
 
 ''' <summary>
 ''' Answers the program's dialogs: a timer on the test's thread hands each form that opens,
-''' message boxes included, to the test's answer.
+''' message boxes included, to the test's answer, and keeps the message boxes' texts.
 ''' </summary>
 Friend Class FormDriver
     Implements IDisposable
@@ -81,8 +81,11 @@ Friend Class FormDriver
                 mSeen.Add(frm)
                 ' Mono's message box draws its text, which it keeps in the field msgbox_text.
                 Dim fldText As FieldInfo = frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Texts.Add(If(fldText Is Nothing, frm.Text, CStr(fldText.GetValue(frm))))
-                mAnswer(frm)
+                If fldText IsNot Nothing Then Texts.Add(CStr(fldText.GetValue(frm)))
+                ' Posted, so that the tick ends and the timer goes on ticking in a dialog the
+                ' answer opens.
+                Dim frmSeen As Form = frm
+                frm.BeginInvoke(New MethodInvoker(Sub() mAnswer(frmSeen)))
             End If
         Next
     End Sub

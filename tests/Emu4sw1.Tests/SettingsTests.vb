@@ -120,4 +120,68 @@ Public Class SettingsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Opens the terminal settings of the registered generic terminal from the registration
+    ''' window, as FrmMain's button does, and hands the dialog to the test's steps; message boxes
+    ''' are answered Yes. Returns the texts of the message boxes.
+    ''' </summary>
+    Private Shared Function RunTerminalSettings(ByVal strSlave As String, ByVal actSteps As Action(Of FrmTerminalSettings)) As List(Of String)
+        ProgramFolder.Prepare(ProgramFolder.Config("1", "<Terminal id=""1""><Name>Generic</Name><SlaveAddress>" & strSlave & _
+                                                        "</SlaveAddress><ModelCode>0000</ModelCode><Points /></Terminal>"))
+        ProgramFolder.RunStartup()
+        Using frm As New FrmTerminalRegistration()
+            frm.Show()
+            frm.dgvList.CurrentCell = frm.dgvList.Rows(0).Cells(0)
+            Using driver As New FormDriver(Sub(dlg)
+                                               If TypeOf dlg Is FrmTerminalSettings Then
+                                                   actSteps(CType(dlg, FrmTerminalSettings))
+                                                   dlg.Close()
+                                               ElseIf Not TypeOf dlg Is FrmDspPointInit Then
+                                                   dlg.DialogResult = DialogResult.Yes
+                                               End If
+                                           End Sub)
+                frm.btnTermSet.PerformClick()
+                frm.Close()
+                Return driver.Texts
+            End Using
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub TerminalSettingsAreReadAndWrittenBack()
+        Dim strValues As New List(Of String)
+        Using line As New SerialLine("1 100 2305" & vbLf & "1 101 -5" & vbLf)
+            Dim strMessages As List(Of String) = RunTerminalSettings("1", _
+                Sub(dlg)
+                    dlg.dgvList.Rows(0).Cells(0).Value = 100
+                    dlg.dgvList.Rows(0).Cells(1).Value = "1"
+                    dlg.dgvList.Rows(1).Cells(0).Value = 101
+                    dlg.dgvList.Rows(1).Cells(1).Value = "1"
+                    dlg.btnRead.PerformClick()
+                    strValues.AddRange({CStr(dlg.dgvList.Rows(0).Cells(2).Value), CStr(dlg.dgvList.Rows(1).Cells(2).Value), dlg.txtResult.Text})
+                    dlg.dgvList.Rows(1).Cells(2).Value = -300
+                    dlg.btnWrite.PerformClick()
+                    dlg.dgvList.Rows(1).Cells(2).Value = 0
+                    dlg.btnRead.PerformClick()
+                    strValues.AddRange({CStr(dlg.dgvList.Rows(1).Cells(2).Value), dlg.txtResult.Text})
+                End Sub)
+            Assert.Equal({"ID0802017", "ID0802016", "ID0802017"}.Select(AddressOf gClsStrings.GetStrings), strMessages)
+        End Using
+        Assert.Equal({"2305", "-5", "Completed", "-300", "Completed"}, strValues)
+    End Sub
+
+    <Fact>
+    Public Sub TerminalSettingsShowTheErrorOfATerminalThatDoesNotAnswer()
+        Dim strResult As String = ""
+        Using line As New SerialLine("1 100 2305" & vbLf)
+            RunTerminalSettings("9", Sub(dlg)
+                                         dlg.dgvList.Rows(0).Cells(0).Value = 100
+                                         dlg.dgvList.Rows(0).Cells(1).Value = "1"
+                                         dlg.btnRead.PerformClick()
+                                         strResult = dlg.txtResult.Text
+                                     End Sub)
+        End Using
+        Assert.Equal("Communication error : Err304", strResult)
+    End Sub
+
 End Class
