@@ -47,7 +47,14 @@ Public Class FrmMain
             ToolTip1.SetToolTip(TransparentS_Import, gClsStrings.GetStrings("ID0202002"))
 
             'Excelインストール確認
-            If (System.Type.GetTypeFromProgID("Excel.Application") Is Nothing) Then
+            Dim typExcel As Type
+            Try
+                typExcel = System.Type.GetTypeFromProgID("Excel.Application")
+            Catch exProgId As NotImplementedException
+                ' Mono activates no COM class: CreateObject makes the program's class of that ProgId.
+                typExcel = GetType(FrmMain).Assembly.GetTypes().FirstOrDefault(Function(t) Attribute.GetCustomAttributes(t, GetType(Runtime.InteropServices.ProgIdAttribute)).Cast(Of Runtime.InteropServices.ProgIdAttribute)().Any(Function(a) a.Value = "Excel.Application"))
+            End Try
+            If (typExcel Is Nothing) Then
                 butReportOut.Enabled = False
                 mExcelFlg = False
             Else

@@ -133,6 +133,7 @@ Public Class ClsMeasuringResult
             End If
 
             srTable = New StreamWriter(strFilename, True, Encoding.GetEncoding(C_FILE_ENCODING))
+            srTable.NewLine = vbCrLf
 
             ' Headers are written only for a new file. Appending to an existing file assumes the
             ' same points in the same order; otherwise the columns no longer match.

@@ -14,6 +14,8 @@ Public Class MainWindowTests
             Assert.Equal("Data acquisition stopped", frm.lblDataAcq.Text)
             Assert.True(frm.butImport.Enabled)
             Assert.False(frm.TransparentS_Import.Visible)
+            Assert.True(frm.butReportOut.Enabled)
+            Assert.False(frm.TransparentS_Report.Visible)
             Assert.True(frm.bgwAcquisition.IsBusy)
 
             frm.DataAcquisitionStart()
