@@ -28,12 +28,14 @@ Friend Module ProgramFolder
         "<Item id=""2""><Name>Energy</Name><RegisterAddress>102</RegisterAddress><RegisterLength>2</RegisterLength><MeasureType>1</MeasureType>" & _
         "<Unit>kWh</Unit><MultiplierId>1</MultiplierId><MaximumCountValue>99999999</MaximumCountValue></Item></MeasureItems></ModelInfo>"
 
-    ''' <summary>Writes Language.set, a configuration and one model, and makes the folder current.</summary>
+    ''' <summary>Writes Language.set, a configuration and one model, removes the logs of earlier tests, and makes the folder current.</summary>
     Friend Sub Prepare(ByVal strConfigXml As String)
         Directory.SetCurrentDirectory(Dir)
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         File.WriteAllText(Path.Combine(Dir, "Language.set"), "0409")
         File.WriteAllText(Path.Combine(Dir, "ConfigInfo.xml"), strConfigXml)
+        If Directory.Exists(Path.Combine(Dir, "LogData")) Then Directory.Delete(Path.Combine(Dir, "LogData"), True)
+        File.Delete(Path.Combine(Dir, "LastResult.csv"))
         Dim strModels As String = Path.Combine(Dir, "Language", "0409", "Models")
         If Directory.Exists(strModels) Then Directory.Delete(strModels, True)
         Directory.CreateDirectory(strModels)

@@ -17,7 +17,6 @@ Public Class ReportTests
     ''' <summary>Hourly logs of 2026-12-01 and the first hour of the next day; the counter wraps at 12:00.</summary>
     Private Shared Sub PrepareLogs()
         ProgramFolder.Prepare(ProgramFolder.Config("1", ""))
-        If Directory.Exists(Path.Combine(ProgramFolder.Dir, "LogData")) Then Directory.Delete(Path.Combine(ProgramFolder.Dir, "LogData"), True)
         Directory.CreateDirectory(Path.Combine(ProgramFolder.Dir, "LogData", "1HOUR"))
         Directory.CreateDirectory(Path.Combine(ProgramFolder.Dir, "LogData", "1MIN"))
         For intHour As Integer = 0 To 24

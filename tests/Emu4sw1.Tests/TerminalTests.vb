@@ -20,8 +20,6 @@ Public Class TerminalTests
 
     Friend Shared Sub PrepareTerminals()
         ProgramFolder.Prepare(ProgramFolder.Config("1", C_TERMINALS))
-        If Directory.Exists(Path.Combine(ProgramFolder.Dir, "LogData")) Then Directory.Delete(Path.Combine(ProgramFolder.Dir, "LogData"), True)
-        File.Delete(Path.Combine(ProgramFolder.Dir, "LastResult.csv"))
     End Sub
 
     <Fact>
