@@ -92,6 +92,12 @@ Friend Class FormDriver
         Next
     End Sub
 
+    ''' <summary>Answers a save dialog with a file's full path, as a user types it and clicks Save.</summary>
+    Public Shared Sub SaveAs(ByVal dlg As Form, ByVal strFile As String)
+        dlg.Controls.OfType(Of ComboBox)().First(Function(c) Not c.Text.StartsWith("*")).Text = strFile
+        dlg.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mTimer.Stop()
         mTimer.Dispose()

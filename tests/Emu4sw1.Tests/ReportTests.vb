@@ -40,8 +40,7 @@ Public Class ReportTests
             actChoose(frm)
             Using driver As New FormDriver(Sub(dlg)
                                                If dlg.Text = "Save As" Then
-                                                   dlg.Controls.OfType(Of ComboBox)().First(Function(c) Not c.Text.StartsWith("*")).Text = mReport
-                                                   dlg.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+                                                   FormDriver.SaveAs(dlg, mReport)
                                                ElseIf Not TypeOf dlg Is FrmMakeReport Then
                                                    dlg.DialogResult = DialogResult.OK
                                                End If

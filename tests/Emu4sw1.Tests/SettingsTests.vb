@@ -52,6 +52,8 @@ Public Class SettingsTests
         Dim strLog As String = Path.Combine(ProgramFolder.Dir, "LogData", "1HOUR", "H261201.csv")
         Directory.CreateDirectory(Path.GetDirectoryName(strLog))
         File.WriteAllText(strLog, "x")
+        Dim strCsv As String = Path.Combine(Path.GetTempPath(), "Emu4sw1Terminals.csv")
+        File.Delete(strCsv)
         ' The main window runs the acquisition worker that registration stops and restarts.
         Emu4sw1.My.MyProject.Forms.FrmMain.Show()
 
@@ -62,6 +64,9 @@ Public Class SettingsTests
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.No)
                 frm.btnEntry.PerformClick()
                 Assert.Equal({gClsStrings.GetStrings("ID0702006")}, driver.Texts)
+            End Using
+            Using driver As New FormDriver(Sub(dlg) FormDriver.SaveAs(dlg, strCsv))
+                frm.ExportCSVBtn.PerformClick()
             End Using
             frm.Close()
         End Using
@@ -74,6 +79,7 @@ Public Class SettingsTests
         Assert.Equal({"1", "2"}, clsSaved.GetTerminalIdList().Cast(Of String))
         Assert.Equal({"Meter A", "1", "0001"}, clsSaved.GetTerminal("1", "").Cast(Of String).Take(3))
         Assert.Equal({"Meter B", "2", "0000"}, clsSaved.GetTerminal("2", "").Cast(Of String).Take(3))
+        Assert.Equal({"Terminal name,Slave address,Circuits", "Meter A,1,-", "Meter B,2,-"}, File.ReadAllLines(strCsv).Take(3).Select(Function(l) l.Substring(0, l.LastIndexOf(","c))))
     End Sub
 
     <Fact>
