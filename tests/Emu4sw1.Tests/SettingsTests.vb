@@ -131,9 +131,9 @@ Public Class SettingsTests
     ''' window, as FrmMain's button does, and hands the dialog to the test's steps; message boxes
     ''' are answered Yes. Returns the texts of the message boxes.
     ''' </summary>
-    Private Shared Function RunTerminalSettings(ByVal strSlave As String, ByVal actSteps As Action(Of FrmTerminalSettings)) As List(Of String)
+    Private Shared Function RunTerminalSettings(ByVal strSlave As String, ByVal actSteps As Action(Of FrmTerminalSettings), Optional ByVal strModel As String = "0000") As List(Of String)
         ProgramFolder.Prepare(ProgramFolder.Config("1", "<Terminal id=""1""><Name>Generic</Name><SlaveAddress>" & strSlave & _
-                                                        "</SlaveAddress><ModelCode>0000</ModelCode><Points /></Terminal>"))
+                                                        "</SlaveAddress><ModelCode>" & strModel & "</ModelCode><Points /></Terminal>"))
         ProgramFolder.RunStartup()
         Using frm As New FrmTerminalRegistration()
             frm.Show()
@@ -188,6 +188,23 @@ Public Class SettingsTests
                                      End Sub)
         End Using
         Assert.Equal("Communication error : Err304", strResult)
+    End Sub
+
+    <Fact>
+    Public Sub SettingOfAModelTerminalIsReadAndWrittenBack()
+        Dim strValues As New List(Of String)
+        Using line As New SerialLine("1 10 0" & vbLf & "1 11 50" & vbLf)
+            RunTerminalSettings("1", Sub(dlg)
+                                         dlg.btnRead.PerformClick()
+                                         strValues.Add(String.Join("|", dlg.dgvList.Rows(1).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue))))
+                                         dlg.dgvList.Rows(1).Cells(1).Value = "100"
+                                         dlg.btnWrite.PerformClick()
+                                         dlg.dgvList.Rows(1).Cells(1).Value = "1"
+                                         dlg.btnRead.PerformClick()
+                                         strValues.AddRange({CStr(dlg.dgvList.Rows(1).Cells(1).Value), dlg.txtResult.Text})
+                                     End Sub, "0001")
+        End Using
+        Assert.Equal({"CT|50|A", "100", "Completed"}, strValues)
     End Sub
 
 End Class
