@@ -31,13 +31,18 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>
-    ''' Creates a report in FrmOutputReport as a user does; the save dialog is given the report's
-    ''' path, message boxes are answered OK. Returns the message boxes' texts.
+    ''' Creates a report in FrmOutputReport as a user does: the report type, the start date and
+    ''' time, then what else the test chooses; the save dialog is given the report's path, message
+    ''' boxes are answered OK. Returns the message boxes' texts.
     ''' </summary>
-    Private Shared Function CreateReport(ByVal actChoose As Action(Of FrmOutputReport)) As List(Of String)
+    Private Shared Function CreateReport(ByVal fncType As Func(Of FrmOutputReport, RadioButton), ByVal dtStart As Date, _
+                                         Optional ByVal actChoose As Action(Of FrmOutputReport) = Nothing) As List(Of String)
         Using frm As New FrmOutputReport()
             frm.Show()
-            actChoose(frm)
+            fncType(frm).Checked = True
+            frm.DateTimePicker_Date.Value = dtStart.Date
+            frm.DateTimePicker_Time.Value = dtStart
+            If actChoose IsNot Nothing Then actChoose(frm)
             Using driver As New FormDriver(Sub(dlg)
                                                If dlg.Text = "Save As" Then
                                                    FormDriver.SaveAs(dlg, mReport)
@@ -64,11 +69,7 @@ Public Class ReportTests
     <Fact>
     Public Sub DailyReportGivesTheUsePerHourAcrossTheCounterWrap()
         PrepareLogs()
-        Dim strMessages As List(Of String) = CreateReport(Sub(frm)
-                                                              frm.RB_Daily.Checked = True
-                                                              frm.DateTimePicker_Date.Value = New Date(2026, 12, 1)
-                                                              frm.DateTimePicker_Time.Value = New Date(2026, 12, 1, 0, 0, 0)
-                                                          End Sub)
+        Dim strMessages As List(Of String) = CreateReport(Function(frm) frm.RB_Daily, New Date(2026, 12, 1))
         Assert.Empty(strMessages)
         Dim lstRows As List(Of String) = ReportRows()
         Assert.Equal(25, lstRows.Count)
@@ -90,12 +91,8 @@ Public Class ReportTests
             bookTemplate.Write(stmFile)
         End Using
 
-        Dim strMessages As List(Of String) = CreateReport(Sub(frm)
-                                                              frm.RB_Monthly.Checked = True
-                                                              frm.DateTimePicker_Date.Value = New Date(2026, 12, 1)
-                                                              frm.DateTimePicker_Time.Value = New Date(2026, 12, 1, 0, 0, 0)
-                                                              frm.ListBox_Style.SelectedItem = "Plain.xls"
-                                                          End Sub)
+        Dim strMessages As List(Of String) = CreateReport(Function(frm) frm.RB_Monthly, New Date(2026, 12, 1), _
+                                                          Sub(frm) frm.ListBox_Style.SelectedItem = "Plain.xls")
         Directory.Delete(Path.GetDirectoryName(strTemplate), True)
 
         Assert.Empty(strMessages)
@@ -113,10 +110,8 @@ Public Class ReportTests
     <Fact>
     Public Sub DetailedReportOfOneHourFromTheMinuteLogs()
         PrepareLogs()
-        Dim strMessages As List(Of String) = CreateReport(Sub(frm)
-                                                              frm.RB_Detailed.Checked = True
-                                                              frm.DateTimePicker_Date.Value = New Date(2026, 12, 1)
-                                                              frm.DateTimePicker_Time.Value = New Date(2026, 12, 1, 10, 0, 0)
+        Dim strMessages As List(Of String) = CreateReport(Function(frm) frm.RB_Detailed, New Date(2026, 12, 1, 10, 0, 0), _
+                                                          Sub(frm)
                                                               frm.ComboBox_SpanUnit.SelectedIndex = 1
                                                               frm.NumericUpDown_Span.Value = 1
                                                           End Sub)
@@ -130,16 +125,10 @@ Public Class ReportTests
     <Fact>
     Public Sub PeriodWithoutDataAndBrokenLogAreReported()
         PrepareLogs()
-        Dim strNoData As List(Of String) = CreateReport(Sub(frm)
-                                                            frm.RB_Daily.Checked = True
-                                                            frm.DateTimePicker_Date.Value = New Date(2026, 11, 1)
-                                                        End Sub)
+        Dim strNoData As List(Of String) = CreateReport(Function(frm) frm.RB_Daily, New Date(2026, 11, 1))
         Dim strLog As String = Path.Combine(ProgramFolder.Dir, "LogData", "1HOUR", "H261201.csv")
         File.WriteAllLines(strLog, File.ReadAllLines(strLog).Select(Function(l, i) If(i = 0, "[LOGGING],1,x,3,7", l)))
-        Dim strBroken As List(Of String) = CreateReport(Sub(frm)
-                                                            frm.RB_Daily.Checked = True
-                                                            frm.DateTimePicker_Date.Value = New Date(2026, 12, 1)
-                                                        End Sub)
+        Dim strBroken As List(Of String) = CreateReport(Function(frm) frm.RB_Daily, New Date(2026, 12, 1))
 
         Assert.Equal({gClsStrings.GetStrings("ID1102005")}, strNoData)
         Assert.Equal({gClsStrings.GetStrings("ID1102006")}, strBroken)
