@@ -90,6 +90,7 @@ Partial Class FrmMeasurePoint
         'MeasurePointDataGrid
         '
         Me.MeasurePointDataGrid.AllowUserToAddRows = False
+        Me.MeasurePointDataGrid.AllowUserToDeleteRows = False
         Me.MeasurePointDataGrid.AllowUserToResizeRows = False
         Me.MeasurePointDataGrid.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _

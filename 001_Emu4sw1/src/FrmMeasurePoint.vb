@@ -1423,6 +1423,19 @@ Public Class FrmMeasurePoint
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 計測点情報リスト [Del]キー押下：選択行の削除
+    ''' </summary>
+    ''' <param name="sender"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub MeasurePointDataGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MeasurePointDataGrid.KeyDown
+        ' [Del]
+        If e.KeyData = Keys.Delete Then
+            MeasurePointDataGrid_UserDeletingRow(sender, New DataGridViewRowCancelEventArgs(MeasurePointDataGrid.CurrentRow))
+        End If
+    End Sub
+
 #End Region  '計測点削除：選択行の削除
 
 #End Region

@@ -41,4 +41,35 @@ Public Class MeasurePointTests
         Assert.Equal({"Voltage X", "0.5"}, {CStr(lstPoint(0)), CStr(lstPoint(6))})
     End Sub
 
+    <Fact>
+    Public Sub DeletedPointIsBlankedAndRegisteredAwayAndTheOthersKeepTheirIds()
+        TerminalTests.PrepareTerminals()
+        ProgramFolder.RunStartup()
+        Emu4sw1.My.MyProject.Forms.FrmMain.Show()
+        Using frm As New FrmMeasurePoint()
+            frm.Show()
+            Application.DoEvents()
+            Dim dgv As DataGridView = frm.MeasurePointDataGrid
+            Dim intRows As Integer = dgv.Rows.Count
+            ' A row-header click selects the row; the Delete key then reaches the grid.
+            dgv.CurrentCell = dgv(0, 1)
+            dgv.Rows(1).Selected = True
+            GetType(DataGridView).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dgv, {New KeyEventArgs(Keys.Delete)})
+            Assert.Equal(intRows, dgv.Rows.Count)
+            Assert.Equal({"1", "2", "3"}, Enumerable.Range(0, 3).Select(Function(r) CStr(dgv.Rows(r).HeaderCell.Value)))
+            Assert.Equal("", CStr(dgv(0, 1).FormattedValue))
+            Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
+                frm.RegisterBtn.PerformClick()
+            End Using
+            frm.Close()
+        End Using
+        Emu4sw1.My.MyProject.Forms.FrmMain.Close()
+        Emu4sw1.My.MyProject.Forms.FrmMain = Nothing
+
+        Dim clsSaved As New ClsConfigInfo()
+        Assert.True(clsSaved.ReadFileData(Path.Combine(ProgramFolder.Dir, "ConfigInfo.xml")))
+        Assert.Equal({"1", "", "3"}, {"1", "2", "3"}.Select(Function(t) String.Join(",", clsSaved.GetPointIdList(t).Cast(Of String))))
+        Assert.Equal("Energy C", CStr(clsSaved.GetTerminal("3", "3")(0)))
+    End Sub
+
 End Class
