@@ -759,7 +759,7 @@ Public Class FrmRealTimeMonitoring
                     tPointData = mslPointTable.Values(i)    ' 対象データ取得
 
                     ' 取得対象とし確認
-                    If dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_TARGET).Value.Equals(False) Then
+                    If dgvDataList.Invoke(Function() dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_TARGET).Value).Equals(False) Then
                         Continue For
                     End If
 
@@ -811,9 +811,11 @@ Public Class FrmRealTimeMonitoring
                                 strMeasuredValue = strTargetValue.ToString
                             End If
 
-                            ' 計測した値と時刻を画面に表示
-                            dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_TIME).Value = strDeviationValue
-                            dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_PRESENT_VALUE).Value = strMeasuredValue
+                            ' 計測した値と時刻を画面に表示（画面のスレッドで）
+                            dgvDataList.Invoke(New MethodInvoker(Sub()
+                                                                     dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_TIME).Value = strDeviationValue
+                                                                     dgvDataList.Rows(i).Cells(E_COL_LIST.E_COL_LIST_PRESENT_VALUE).Value = strMeasuredValue
+                                                                 End Sub))
 
                             ' A short pause between successful reads.
                             Threading.Thread.Sleep(5)

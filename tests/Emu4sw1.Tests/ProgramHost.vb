@@ -21,9 +21,12 @@ Module ProgramHost
             Case "monitor"
                 Click(frmMain, frmMain.butRealTime)
                 Dim frmMonitor As FrmRealTimeMonitoring = WaitForm(Of FrmRealTimeMonitoring)()
+                Dim blnOffThread As Boolean = False
+                AddHandler frmMonitor.dgvDataList.CellValueChanged, Sub() blnOffThread = blnOffThread Or frmMonitor.dgvDataList.InvokeRequired
                 Click(frmMonitor, frmMonitor.btnStart)
                 WaitUntil(Function() frmMonitor.Invoke(Function() RowsOf(frmMonitor.dgvDataList, 4).All(Function(r) r <> "")))
                 Print(frmMonitor, frmMonitor.dgvDataList, 0, 1, 5, 6)
+                If blnOffThread Then Console.WriteLine("CELLS WRITTEN OFF THE FORM'S THREAD")
                 Click(frmMonitor, frmMonitor.btnStop)
                 Click(frmMonitor, frmMonitor.btnClose)
             Case "acquire", "lastresult"

@@ -65,6 +65,7 @@ Public Class TerminalTests
             strOut = SerialLine.RunProgram("monitor")
         End Using
 
+        Assert.DoesNotContain("CELLS WRITTEN OFF THE FORM'S THREAD", strOut)
         Assert.Equal({"ROW|Voltage A|Meter A|230.5|V", "ROW|Current B|Meter B|Err304|A", "ROW|Energy C|Meter C|50.00|kWh"}, _
                      strOut.Select(Function(s) s.Substring(0, s.LastIndexOf("|"))))
     End Sub
