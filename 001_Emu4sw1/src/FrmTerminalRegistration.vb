@@ -135,6 +135,9 @@ Public Class FrmTerminalRegistration
         ' 言語の選択
         gClsStrings.SetTranslationForm(Me)
 
+        ' 型式の編集開始時にBindingContextが作られると、その編集が終了してしまうため先に作成する
+        Me.BindingContext = New BindingContext()
+
         ' DataGridViewコントロール内容(1)
         InitTerminalList(dgvList)
 
@@ -525,7 +528,55 @@ Public Class FrmTerminalRegistration
         ' when a model changes.
         mChangeFlag = True
 
+        ' 型式セルには型式名でなく型式コードを保持する
+        If e.ColumnIndex = C_COL_MODEL AndAlso e.RowIndex >= 0 Then
+            Dim drvModel As DataRowView = FindModelItem(e.RowIndex, C_COLUMN_DISPLAY, dgvList.Rows(e.RowIndex).Cells(C_COL_MODEL).Value)
+            If drvModel IsNot Nothing Then
+                dgvList.Rows(e.RowIndex).Cells(C_COL_MODEL).Value = drvModel(C_COLUMN_VALUE)
+            End If
+        End If
+
     End Sub
+
+    '****************************************************************************
+    ' Summary      : DataGridViewセル書式設定のイベントハンドラ（型式コードを型式名で表示）
+    ' Parameters   : sender As System.Object
+    '              : e As System.Windows.Forms.DataGridViewCellFormattingEventArgs
+    ' Returns      : なし
+    ' Overrides    : なし
+    '****************************************************************************
+    Private Sub dgvList_CellFormatting(ByVal sender As Object, _
+                                       ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) _
+                                       Handles dgvList.CellFormatting
+
+        If e.ColumnIndex = C_COL_MODEL AndAlso e.RowIndex >= 0 Then
+            Dim drvModel As DataRowView = FindModelItem(e.RowIndex, C_COLUMN_VALUE, e.Value)
+            If drvModel IsNot Nothing Then
+                e.Value = drvModel(C_COLUMN_DISPLAY)
+                e.FormattingApplied = True
+            End If
+        End If
+
+    End Sub
+
+    '****************************************************************************
+    ' Summary      : 型式セルの選択肢から、指定列の値が一致する項目を取得する
+    ' Parameters   : intRow As Integer
+    '              : strColumn As String
+    '              : value As Object
+    ' Returns      : 一致した項目（ない場合はNothing）
+    ' Overrides    : なし
+    '****************************************************************************
+    Private Function FindModelItem(ByVal intRow As Integer, ByVal strColumn As String, ByVal value As Object) As DataRowView
+
+        For Each drvModel As DataRowView In CType(CType(dgvList.Rows(intRow).Cells(C_COL_MODEL), DataGridViewComboBoxCell).DataSource, DataView)
+            If drvModel(strColumn).Equals(value) Then
+                Return drvModel
+            End If
+        Next
+        Return Nothing
+
+    End Function
 
     '****************************************************************************
     ' Summary      : DataGridViewデータエラーのイベントハンドラ
@@ -612,6 +663,24 @@ Public Class FrmTerminalRegistration
         ' Pending cell edits are validated and committed before the row is selected, so Delete and
         ' the settings dialog see committed values.
         Me.Validate()
+    End Sub
+
+    '****************************************************************************
+    ' Summary      : DataGridViewマウス押下のイベントハンドラ（行ヘッダの行をアクティブにする）
+    ' Parameters   : sender As System.Object
+    '              : e As System.Windows.Forms.MouseEventArgs
+    ' Returns      : なし
+    ' Overrides    : なし
+    '****************************************************************************
+    Private Sub dgvList_MouseDown(ByVal sender As Object, _
+                                  ByVal e As System.Windows.Forms.MouseEventArgs) _
+                                  Handles dgvList.MouseDown
+
+        Dim hti As DataGridView.HitTestInfo = dgvList.HitTest(e.X, e.Y)
+        If hti.Type = DataGridViewHitTestType.RowHeader AndAlso dgvList.CurrentCellAddress.Y <> hti.RowIndex Then
+            dgvList.CurrentCell = dgvList.Rows(hti.RowIndex).Cells(Math.Max(dgvList.CurrentCellAddress.X, 0))
+        End If
+
     End Sub
 
     '****************************************************************************
@@ -1210,6 +1279,8 @@ Public Class FrmTerminalRegistration
             ' 型式列の場合
             If (3 = dgv.CurrentCell.OwningColumn.Index) Then
                 dataGridViewComboBox = CType(e.Control, DataGridViewComboBoxEditingControl)
+                ' 編集開始時はセルの型式を選択する
+                dataGridViewComboBox.SelectedValue = GetCellString(dgv.CurrentCell.Value)
                 ' The model shown when editing starts is captured so that a declined change can be
                 ' restored.
                 strBfrModelCode = DirectCast(dataGridViewComboBox.SelectedValue, String)
@@ -1221,7 +1292,8 @@ Public Class FrmTerminalRegistration
         End If
     End Sub
 
-    Private Sub dgvList_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvList.CellEndEdit
+    ' 編集開始時にも削除する（取り消された編集ではCellEndEditが発生しないことがあるため）
+    Private Sub dgvList_CellEndEdit(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvList.CellEndEdit, dgvList.CellBeginEdit
         If (dataGridViewComboBox IsNot Nothing) Then
             ' DataGridViewコンボボックスのハンドラ削除
             RemoveHandler dataGridViewComboBox.SelectedIndexChanged, AddressOf dataGridViewComboBox_SelectedIndexChanged

@@ -36,13 +36,25 @@ Public Class SettingsTests
         Assert.Equal({"1", "9600"}, {clsSaved.CommPortNo, clsSaved.CommBaudrate})
     End Sub
 
-    Private Shared Sub SetRow(ByVal frm As FrmTerminalRegistration, ByVal intRow As Integer, ByVal strName As String, ByVal strSlave As String, ByVal strModel As String)
+    Private Shared ReadOnly Property GenericModel As String
+        Get
+            Return gClsStrings.GetStrings("ID0702004")
+        End Get
+    End Property
+
+    ''' <summary>Chooses a model as a user does: edits the model cell, picks the name in the grid's combo box, ends the edit.</summary>
+    Private Shared Sub ChooseModel(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strModelName As String)
+        dgv.CurrentCell = dgv.Rows(intRow).Cells(3)
+        dgv.BeginEdit(True)
+        Dim cmb As DataGridViewComboBoxEditingControl = CType(dgv.EditingControl, DataGridViewComboBoxEditingControl)
+        cmb.SelectedIndex = cmb.FindStringExact(strModelName)
+        dgv.EndEdit()
+    End Sub
+
+    Private Shared Sub SetRow(ByVal frm As FrmTerminalRegistration, ByVal intRow As Integer, ByVal strName As String, ByVal strSlave As String, ByVal strModelName As String)
         frm.dgvList.Rows(intRow).Cells(0).Value = strName
         frm.dgvList.Rows(intRow).Cells(1).Value = strSlave
-        frm.dgvList.Rows(intRow).Cells(3).Value = strModel
-        ' The circuits that choosing a single-circuit model writes (Mono's grid opens no combo box
-        ' editor from code).
-        frm.dgvList.Rows(intRow).Cells(2).Value = "-"
+        ChooseModel(frm.dgvList, intRow, strModelName)
     End Sub
 
     <Fact>
@@ -59,8 +71,8 @@ Public Class SettingsTests
 
         Using frm As New FrmTerminalRegistration()
             frm.Show()
-            SetRow(frm, 0, "Meter A", "1", "0001")
-            SetRow(frm, 1, "Meter B", "2", "0000")
+            SetRow(frm, 0, "Meter A", "1", "PM-1")
+            SetRow(frm, 1, "Meter B", "2", GenericModel)
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.No)
                 frm.btnEntry.PerformClick()
                 Assert.Equal({gClsStrings.GetStrings("ID0702006")}, driver.Texts)
@@ -79,7 +91,7 @@ Public Class SettingsTests
         Assert.Equal({"1", "2"}, clsSaved.GetTerminalIdList().Cast(Of String))
         Assert.Equal({"Meter A", "1", "0001"}, clsSaved.GetTerminal("1", "").Cast(Of String).Take(3))
         Assert.Equal({"Meter B", "2", "0000"}, clsSaved.GetTerminal("2", "").Cast(Of String).Take(3))
-        Assert.Equal({"Terminal name,Slave address,Circuits", "Meter A,1,-", "Meter B,2,-"}, File.ReadAllLines(strCsv).Take(3).Select(Function(l) l.Substring(0, l.LastIndexOf(","c))))
+        Assert.Equal({"Meter A,1,-,PM-1", "Meter B,2,-," & GenericModel}, File.ReadAllLines(strCsv).Skip(1).Take(2))
     End Sub
 
     <Fact>
@@ -90,10 +102,10 @@ Public Class SettingsTests
         Using frm As New FrmTerminalRegistration()
             frm.Show()
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
-                SetRow(frm, 0, "", "1", "0000")
+                SetRow(frm, 0, "", "1", GenericModel)
                 frm.btnEntry.PerformClick()
-                SetRow(frm, 0, "Meter A", "1", "0000")
-                SetRow(frm, 1, "Meter A", "2", "0000")
+                SetRow(frm, 0, "Meter A", "1", GenericModel)
+                SetRow(frm, 1, "Meter A", "2", GenericModel)
                 frm.btnEntry.PerformClick()
                 Assert.Equal({gClsStrings.GetStrings("ID0702005"), gClsStrings.GetStrings("ID0702005")}, driver.Texts)
             End Using
@@ -111,33 +123,59 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub MultiCircuitTerminalGetsSubUnitRowsAndTheRowsAfterItAreShown()
+    Public Sub MultiCircuitTerminalsGetSubUnitRowsWhoseModelsAreChosenAndSaved()
         ProgramFolder.Prepare(ProgramFolder.Config("1", _
             "<Terminal id=""1""><Name>Main</Name><SlaveAddress>1</SlaveAddress><ModelCode>0002</ModelCode><Points /></Terminal>" & _
             "<Terminal id=""2""><Name>Meter B</Name><SlaveAddress>2</SlaveAddress><ModelCode>0000</ModelCode><Points /></Terminal>"))
-        File.WriteAllText(Path.Combine(ProgramFolder.Dir, "Language", "0409", "Models", "0002.xml"), ProgramFolder.C_MODEL_0001.Replace("<ModelInfo>", "<ModelInfo UnitType=""0"">"))
+        Dim strModels As String = Path.Combine(ProgramFolder.Dir, "Language", "0409", "Models")
+        File.WriteAllText(Path.Combine(strModels, "0002.xml"), ProgramFolder.C_MODEL_0001.Replace("<ModelInfo>", "<ModelInfo UnitType=""0"">").Replace(">PM-1<", ">PM-3<"))
+        File.WriteAllText(Path.Combine(strModels, "0003.xml"), ProgramFolder.C_MODEL_0001.Replace(">PM-1<", ">PM-S<").Replace("<ModelInfo>", _
+            "<ModelInfo UnitType=""1""><MainUnitItems><Item id=""1""><ModelCode>0002</ModelCode><SubFront>0</SubFront></Item></MainUnitItems>" & _
+            "<CircuitInfo><CircuitNum>1</CircuitNum><OffsetValue>10</OffsetValue></CircuitInfo>"))
         ProgramFolder.RunStartup()
         Using frm As New FrmTerminalRegistration()
             frm.Show()
-            Assert.Equal({"1", "1-1", "1-2", "1-3", "2"}, frm.dgvList.Rows.Cast(Of DataGridViewRow).Take(5).Select(Function(r) CStr(r.HeaderCell.Value)))
-            Assert.Equal("Main", frm.dgvList.Rows(0).Cells(0).Value)
-            Assert.Equal("Meter B", frm.dgvList.Rows(4).Cells(0).Value)
+            Dim dgv As DataGridView = frm.dgvList
+            Assert.Equal({"1", "1-1", "1-2", "1-3", "2"}, dgv.Rows.Cast(Of DataGridViewRow).Take(5).Select(Function(r) CStr(r.HeaderCell.Value)))
+            Assert.Equal({"Main", "PM-3", "Meter B", GenericModel}, {dgv(0, 0).FormattedValue, dgv(3, 0).FormattedValue, dgv(0, 4).FormattedValue, dgv(3, 4).FormattedValue})
+
+            dgv(0, 1).Value = "Sub 1"
+            ChooseModel(dgv, 1, "PM-S")
+            ' An edit cancelled on the row below (Escape) leaves that row alone.
+            dgv.CurrentCell = dgv(3, 6)
+            dgv.BeginEdit(True)
+            dgv.CancelEdit()
+            SetRow(frm, 5, "Main 3", "7", "PM-3")
+            Assert.Equal({"3", "3-1", "3-2", "3-3", "4", "5"}, dgv.Rows.Cast(Of DataGridViewRow).Skip(5).Take(6).Select(Function(r) CStr(r.HeaderCell.Value)))
+            dgv(0, 6).Value = "Sub 3"
+            ChooseModel(dgv, 6, "PM-S")
+            Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
+                frm.btnEntry.PerformClick()
+                Assert.Empty(driver.Texts)
+            End Using
             frm.Close()
         End Using
+
+        Dim clsSaved As New ClsConfigInfo()
+        Assert.True(clsSaved.ReadFileData(ConfigFile))
+        Assert.Equal({"Sub 1|1|0003", "Main 3|7|0002", "Sub 3|7|0003"}, {"1-1", "3", "3-1"}.Select(Function(t) String.Join("|", clsSaved.GetTerminal(t, "").Cast(Of String).Take(3))))
     End Sub
 
     ''' <summary>
-    ''' Opens the terminal settings of the registered generic terminal from the registration
-    ''' window, as FrmMain's button does, and hands the dialog to the test's steps; message boxes
-    ''' are answered Yes. Returns the texts of the message boxes.
+    ''' Opens the terminal settings of the terminal registered in row 2 from the registration
+    ''' window, after a click on that row's header, and hands the dialog to the test's steps;
+    ''' message boxes are answered Yes. Returns the texts of the message boxes.
     ''' </summary>
     Private Shared Function RunTerminalSettings(ByVal strSlave As String, ByVal actSteps As Action(Of FrmTerminalSettings), Optional ByVal strModel As String = "0000") As List(Of String)
-        ProgramFolder.Prepare(ProgramFolder.Config("1", "<Terminal id=""1""><Name>Generic</Name><SlaveAddress>" & strSlave & _
+        ProgramFolder.Prepare(ProgramFolder.Config("1", "<Terminal id=""1""><Name>Other</Name><SlaveAddress>5</SlaveAddress><ModelCode>0000</ModelCode><Points /></Terminal>" & _
+                                                        "<Terminal id=""2""><Name>Generic</Name><SlaveAddress>" & strSlave & _
                                                         "</SlaveAddress><ModelCode>" & strModel & "</ModelCode><Points /></Terminal>"))
         ProgramFolder.RunStartup()
         Using frm As New FrmTerminalRegistration()
             frm.Show()
-            frm.dgvList.CurrentCell = frm.dgvList.Rows(0).Cells(0)
+            Dim rctRow As Drawing.Rectangle = frm.dgvList.GetRowDisplayRectangle(1, False)
+            GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.dgvList, _
+                {New MouseEventArgs(MouseButtons.Left, 1, frm.dgvList.RowHeadersWidth \ 2, rctRow.Top + rctRow.Height \ 2, 0)})
             Using driver As New FormDriver(Sub(dlg)
                                                If TypeOf dlg Is FrmTerminalSettings Then
                                                    actSteps(CType(dlg, FrmTerminalSettings))
