@@ -529,12 +529,7 @@ Public Class FrmTerminalRegistration
         mChangeFlag = True
 
         ' 型式セルには型式名でなく型式コードを保持する
-        If e.ColumnIndex = C_COL_MODEL AndAlso e.RowIndex >= 0 Then
-            Dim drvModel As DataRowView = FindModelItem(e.RowIndex, C_COLUMN_DISPLAY, dgvList.Rows(e.RowIndex).Cells(C_COL_MODEL).Value)
-            If drvModel IsNot Nothing Then
-                dgvList.Rows(e.RowIndex).Cells(C_COL_MODEL).Value = drvModel(C_COLUMN_VALUE)
-            End If
-        End If
+        SetComboEditValue(dgvList, e)
 
     End Sub
 
@@ -550,33 +545,14 @@ Public Class FrmTerminalRegistration
                                        Handles dgvList.CellFormatting
 
         If e.ColumnIndex = C_COL_MODEL AndAlso e.RowIndex >= 0 Then
-            Dim drvModel As DataRowView = FindModelItem(e.RowIndex, C_COLUMN_VALUE, e.Value)
-            If drvModel IsNot Nothing Then
-                e.Value = drvModel(C_COLUMN_DISPLAY)
+            Dim objModelName As Object = GetComboDisplay(dgvList.Rows(e.RowIndex).Cells(C_COL_MODEL), e.Value)
+            If objModelName IsNot Nothing Then
+                e.Value = objModelName
                 e.FormattingApplied = True
             End If
         End If
 
     End Sub
-
-    '****************************************************************************
-    ' Summary      : 型式セルの選択肢から、指定列の値が一致する項目を取得する
-    ' Parameters   : intRow As Integer
-    '              : strColumn As String
-    '              : value As Object
-    ' Returns      : 一致した項目（ない場合はNothing）
-    ' Overrides    : なし
-    '****************************************************************************
-    Private Function FindModelItem(ByVal intRow As Integer, ByVal strColumn As String, ByVal value As Object) As DataRowView
-
-        For Each drvModel As DataRowView In CType(CType(dgvList.Rows(intRow).Cells(C_COL_MODEL), DataGridViewComboBoxCell).DataSource, DataView)
-            If drvModel(strColumn).Equals(value) Then
-                Return drvModel
-            End If
-        Next
-        Return Nothing
-
-    End Function
 
     '****************************************************************************
     ' Summary      : DataGridViewデータエラーのイベントハンドラ

@@ -43,7 +43,7 @@ Partial Class FrmTerminalSettings
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.dgvList.Location = New System.Drawing.Point(12, 37)
         Me.dgvList.Name = "dgvList"
-        Me.dgvList.RowTemplate.Height = 16
+        Me.dgvList.RowTemplate.Height = 18
         Me.dgvList.Size = New System.Drawing.Size(578, 339)
         Me.dgvList.StandardTab = True
         Me.dgvList.TabIndex = 0

@@ -271,6 +271,9 @@ Public Class FrmTerminalSettings
         '言語初期処理
         gClsStrings.SetTranslationForm(Me)
 
+        ' リスト項目の編集開始時にBindingContextが作られると、その編集が終了してしまうため先に作成する
+        Me.BindingContext = New BindingContext()
+
         txtSlaveAddr.Text = mSlaveAddr.ToString()
 
         ' While the mask flag is set, CellValueChanged does nothing, so filling the grid neither
@@ -731,7 +734,7 @@ Public Class FrmTerminalSettings
         ' 選択されたDataGridViewを取得
         Dim dgv As DataGridView = CType(sender, DataGridView)
 
-        If dgv.IsCurrentCellDirty() Then
+        If dgv.IsCurrentCellDirty() OrElse Not CStr(e.FormattedValue).Equals(CStr(dgv.CurrentCell.FormattedValue)) Then
             ' 検証対象の行を取得
             Dim dgrow As DataGridViewRow = dgv.Rows(e.RowIndex)
             ' 項目入力値を取得（キャスト前に取得すること）
@@ -1002,6 +1005,11 @@ Public Class FrmTerminalSettings
 
         dgVadvse = CType(sender, DataGridView)
 
+        ' リスト項目のセルには表示名でなく値を保持する（置き換えた値でこのイベントが再度発生する）
+        If SetComboEditValue(dgVadvse, e) Then
+            Return
+        End If
+
         dgRow = dgVadvse.Rows(e.RowIndex)
         info = CType(dgRow.Tag, ClsSetItemInfo)
         subItem = New ArrayList()
@@ -1031,6 +1039,34 @@ Public Class FrmTerminalSettings
             End If
             mChangeFlag = True
             UpdateButtonState(CType(sender, DataGridView))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' DataGridView書式設定（リスト項目は値を表示名で表示する）
+    ''' </summary>
+    ''' <param name="sender"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub dgvList_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles dgvList.CellFormatting
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
+            Dim objDisplay As Object = GetComboDisplay(dgvList.Rows(e.RowIndex).Cells(e.ColumnIndex), e.Value)
+            If objDisplay IsNot Nothing Then
+                e.Value = objDisplay
+                e.FormattingApplied = True
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' DataGridView編集コントロール表示（リスト項目はセルの値の項目を選択する）
+    ''' </summary>
+    ''' <param name="sender"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub dgvList_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvList.EditingControlShowing
+        If TypeOf e.Control Is DataGridViewComboBoxEditingControl Then
+            CType(e.Control, DataGridViewComboBoxEditingControl).SelectedValue = GetCellString(dgvList.CurrentCell.Value)
         End If
     End Sub
 

@@ -355,6 +355,46 @@ Module MdlCommon
         Return CType(sz.Width, Integer)
     End Function
 
+    ''' <summary>コンボボックスセルの選択肢（DataSource）から、値が一致する項目の表示名を取得する</summary>
+    ''' <param name="cell">対象のセル</param>
+    ''' <param name="value">セルの値</param>
+    ''' <returns>表示名（選択肢を持つコンボボックスセルでない場合、一致する項目がない場合はNothing）</returns>
+    Public Function GetComboDisplay(ByVal cell As DataGridViewCell, ByVal value As Object) As Object
+
+        Dim cmbCell As DataGridViewComboBoxCell = TryCast(cell, DataGridViewComboBoxCell)
+        If cmbCell Is Nothing OrElse cmbCell.DataSource Is Nothing Then
+            Return Nothing
+        End If
+
+        For Each drvItem As DataRowView In CType(cmbCell.DataSource, DataView)
+            If drvItem(cmbCell.ValueMember).Equals(value) Then
+                Return drvItem(cmbCell.DisplayMember)
+            End If
+        Next
+        Return Nothing
+
+    End Function
+
+    ''' <summary>
+    ''' コンボボックスの編集の確定でセルに表示名が入った場合、選択された項目の値に置き換える
+    ''' </summary>
+    ''' <param name="dgv">対象のDataGridView</param>
+    ''' <param name="e">値が変更されたセル</param>
+    ''' <returns>置き換えた場合はTrue</returns>
+    Public Function SetComboEditValue(ByVal dgv As DataGridView, ByVal e As DataGridViewCellEventArgs) As Boolean
+
+        Dim cmbEdit As DataGridViewComboBoxEditingControl = TryCast(dgv.EditingControl, DataGridViewComboBoxEditingControl)
+        If cmbEdit Is Nothing OrElse cmbEdit.SelectedValue Is Nothing _
+        OrElse Not dgv.CurrentCellAddress.Equals(New Point(e.ColumnIndex, e.RowIndex)) _
+        OrElse cmbEdit.SelectedValue.Equals(dgv.CurrentCell.Value) Then
+            Return False
+        End If
+
+        dgv.CurrentCell.Value = cmbEdit.SelectedValue
+        Return True
+
+    End Function
+
     ''' <summary>
     ''' Rebuilds gHtModelCodeInfo from scratch, mapping terminal id to model code, on every call.
     ''' </summary>

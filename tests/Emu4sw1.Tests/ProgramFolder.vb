@@ -23,7 +23,7 @@ Friend Module ProgramFolder
         "<MultiplierItems><Item id=""1""><RegisterAddress>200</RegisterAddress></Item></MultiplierItems>" & _
         "<ConfigItems><Item id=""1""><SubItem id=""1""><Name>Mode</Name><RegisterAddress>10</RegisterAddress><RegisterLength>1</RegisterLength>" & _
         "<SetType>0</SetType><DefaultValue>0</DefaultValue><Unit /><ListItems><ListItem id=""1""><Display>Normal</Display><Value>0</Value>" & _
-        "</ListItem></ListItems></SubItem></Item><Item id=""2""><SubItem id=""1""><Name>CT</Name><RegisterAddress>11</RegisterAddress>" & _
+        "</ListItem><ListItem id=""2""><Display>Fast</Display><Value>1</Value></ListItem></ListItems></SubItem></Item><Item id=""2""><SubItem id=""1""><Name>CT</Name><RegisterAddress>11</RegisterAddress>" & _
         "<RegisterLength>1</RegisterLength><SetType>1</SetType><MinimumValue>1</MinimumValue><MaximumValue>6000</MaximumValue><DefaultValue>5</DefaultValue>" & _
         "<Unit>A</Unit></SubItem></Item></ConfigItems><MeasureItems><Item id=""1""><Name>Voltage</Name><RegisterAddress>100</RegisterAddress>" & _
         "<RegisterLength>1</RegisterLength><MeasureType>0</MeasureType><Unit>V</Unit><MultiplierId>0</MultiplierId></Item>" & _

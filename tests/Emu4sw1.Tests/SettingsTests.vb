@@ -42,19 +42,23 @@ Public Class SettingsTests
         End Get
     End Property
 
-    ''' <summary>Chooses a model as a user does: edits the model cell, picks the name in the grid's combo box, ends the edit.</summary>
-    Private Shared Sub ChooseModel(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal strModelName As String)
-        dgv.CurrentCell = dgv.Rows(intRow).Cells(3)
+    ''' <summary>Enters a value as a user does: edits the cell, types the text or picks it in the grid's combo box, ends the edit.</summary>
+    Friend Shared Sub Enter(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal intColumn As Integer, ByVal strText As String)
+        dgv.CurrentCell = dgv.Rows(intRow).Cells(intColumn)
         dgv.BeginEdit(True)
-        Dim cmb As DataGridViewComboBoxEditingControl = CType(dgv.EditingControl, DataGridViewComboBoxEditingControl)
-        cmb.SelectedIndex = cmb.FindStringExact(strModelName)
+        Dim cmb As ComboBox = TryCast(dgv.EditingControl, ComboBox)
+        If cmb Is Nothing Then
+            dgv.EditingControl.Text = strText
+        Else
+            cmb.SelectedIndex = cmb.FindStringExact(strText)
+        End If
         dgv.EndEdit()
     End Sub
 
     Private Shared Sub SetRow(ByVal frm As FrmTerminalRegistration, ByVal intRow As Integer, ByVal strName As String, ByVal strSlave As String, ByVal strModelName As String)
         frm.dgvList.Rows(intRow).Cells(0).Value = strName
         frm.dgvList.Rows(intRow).Cells(1).Value = strSlave
-        ChooseModel(frm.dgvList, intRow, strModelName)
+        Enter(frm.dgvList, intRow, 3, strModelName)
     End Sub
 
     <Fact>
@@ -140,7 +144,7 @@ Public Class SettingsTests
             Assert.Equal({"Main", "PM-3", "Meter B", GenericModel}, {dgv(0, 0).FormattedValue, dgv(3, 0).FormattedValue, dgv(0, 4).FormattedValue, dgv(3, 4).FormattedValue})
 
             dgv(0, 1).Value = "Sub 1"
-            ChooseModel(dgv, 1, "PM-S")
+            Enter(dgv, 1, 3, "PM-S")
             ' An edit cancelled on the row below (Escape) leaves that row alone.
             dgv.CurrentCell = dgv(3, 6)
             dgv.BeginEdit(True)
@@ -148,7 +152,7 @@ Public Class SettingsTests
             SetRow(frm, 5, "Main 3", "7", "PM-3")
             Assert.Equal({"3", "3-1", "3-2", "3-3", "4", "5"}, dgv.Rows.Cast(Of DataGridViewRow).Skip(5).Take(6).Select(Function(r) CStr(r.HeaderCell.Value)))
             dgv(0, 6).Value = "Sub 3"
-            ChooseModel(dgv, 6, "PM-S")
+            Enter(dgv, 6, 3, "PM-S")
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
                 frm.btnEntry.PerformClick()
                 Assert.Empty(driver.Texts)
@@ -176,9 +180,14 @@ Public Class SettingsTests
             Dim rctRow As Drawing.Rectangle = frm.dgvList.GetRowDisplayRectangle(1, False)
             GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.dgvList, _
                 {New MouseEventArgs(MouseButtons.Left, 1, frm.dgvList.RowHeadersWidth \ 2, rctRow.Top + rctRow.Height \ 2, 0)})
+            Dim exStep As Exception = Nothing
             Using driver As New FormDriver(Sub(dlg)
                                                If TypeOf dlg Is FrmTerminalSettings Then
-                                                   actSteps(CType(dlg, FrmTerminalSettings))
+                                                   Try
+                                                       actSteps(CType(dlg, FrmTerminalSettings))
+                                                   Catch ex As Exception
+                                                       exStep = ex
+                                                   End Try
                                                    dlg.Close()
                                                ElseIf Not TypeOf dlg Is FrmDspPointInit Then
                                                    dlg.DialogResult = DialogResult.Yes
@@ -186,6 +195,7 @@ Public Class SettingsTests
                                            End Sub)
                 frm.btnTermSet.PerformClick()
                 frm.Close()
+                If exStep IsNot Nothing Then Throw exStep
                 Return driver.Texts
             End Using
         End Using
@@ -197,13 +207,13 @@ Public Class SettingsTests
         Using line As New SerialLine("1 100 2305" & vbLf & "1 101 -5" & vbLf)
             Dim strMessages As List(Of String) = RunTerminalSettings("1", _
                 Sub(dlg)
-                    dlg.dgvList.Rows(0).Cells(0).Value = 100
-                    dlg.dgvList.Rows(0).Cells(1).Value = "1"
-                    dlg.dgvList.Rows(1).Cells(0).Value = 101
-                    dlg.dgvList.Rows(1).Cells(1).Value = "1"
+                    For intRow As Integer = 0 To 1
+                        Enter(dlg.dgvList, intRow, 0, CStr(100 + intRow))
+                        Enter(dlg.dgvList, intRow, 1, "1")
+                    Next
                     dlg.btnRead.PerformClick()
                     strValues.AddRange({CStr(dlg.dgvList.Rows(0).Cells(2).Value), CStr(dlg.dgvList.Rows(1).Cells(2).Value), dlg.txtResult.Text})
-                    dlg.dgvList.Rows(1).Cells(2).Value = -300
+                    Enter(dlg.dgvList, 1, 2, "-300")
                     dlg.btnWrite.PerformClick()
                     dlg.dgvList.Rows(1).Cells(2).Value = 0
                     dlg.btnRead.PerformClick()
@@ -231,18 +241,29 @@ Public Class SettingsTests
     <Fact>
     Public Sub SettingOfAModelTerminalIsReadAndWrittenBack()
         Dim strValues As New List(Of String)
-        Using line As New SerialLine("1 10 0" & vbLf & "1 11 50" & vbLf)
+        Using line As New SerialLine("1 10 1" & vbLf & "1 11 50" & vbLf)
             RunTerminalSettings("1", Sub(dlg)
+                                         Dim dgv As DataGridView = dlg.dgvList
                                          dlg.btnRead.PerformClick()
-                                         strValues.Add(String.Join("|", dlg.dgvList.Rows(1).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue))))
-                                         dlg.dgvList.Rows(1).Cells(1).Value = "100"
+                                         strValues.AddRange(Enumerable.Range(0, 2).Select(Function(r) String.Join("|", dgv.Rows(r).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))))
+                                         ' An edit of the list item left without a pick keeps its value.
+                                         dgv.CurrentCell = dgv(1, 0)
+                                         dgv.BeginEdit(True)
+                                         dgv.EndEdit()
+                                         strValues.Add(CStr(dgv(1, 0).Value))
+                                         Enter(dgv, 1, 1, "7000")
+                                         strValues.Add(CStr(dgv(1, 1).Value))
+                                         Enter(dgv, 1, 1, "100")
+                                         Enter(dgv, 0, 1, "Normal")
+                                         strValues.AddRange({CStr(dgv(1, 0).Value), CStr(dgv(1, 0).FormattedValue)})
                                          dlg.btnWrite.PerformClick()
-                                         dlg.dgvList.Rows(1).Cells(1).Value = "1"
+                                         dgv(1, 0).Value = "1"
+                                         dgv(1, 1).Value = "1"
                                          dlg.btnRead.PerformClick()
-                                         strValues.AddRange({CStr(dlg.dgvList.Rows(1).Cells(1).Value), dlg.txtResult.Text})
+                                         strValues.AddRange({CStr(dgv(1, 0).Value), CStr(dgv(1, 1).Value), dlg.txtResult.Text})
                                      End Sub, "0001")
         End Using
-        Assert.Equal({"CT|50|A", "100", "Completed"}, strValues)
+        Assert.Equal({"Mode|Fast|", "CT|50|A", "1", "50", "0", "Normal", "0", "100", "Completed"}, strValues)
     End Sub
 
 End Class
