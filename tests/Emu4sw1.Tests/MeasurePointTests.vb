@@ -1,14 +1,6 @@
 ''' <summary>G7 measure points.</summary>
 Public Class MeasurePointTests
 
-    ''' <summary>Types into a text cell as a user does: edit, then leave the cell.</summary>
-    Private Shared Sub Type(ByVal dgv As DataGridView, ByVal intRow As Integer, ByVal intColumn As Integer, ByVal strText As String)
-        dgv.CurrentCell = dgv.Rows(intRow).Cells(intColumn)
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = strText
-        dgv.CurrentCell = dgv.Rows(intRow).Cells(If(intColumn = 0, 4, 0))
-    End Sub
-
     <Fact>
     Public Sub MeasurePointsAreEditedAndRegisteredAndDuplicateNamesRefused()
         ProgramFolder.Prepare(ProgramFolder.Config("1", TerminalTests.C_TERMINALS))
@@ -21,11 +13,11 @@ Public Class MeasurePointTests
             Dim dgv As DataGridView = frm.MeasurePointDataGrid
             lstRows = Enumerable.Range(0, 3).Select(Function(r) String.Join("|", Enumerable.Range(0, 4).Select(Function(c) CStr(dgv(c, r).FormattedValue)))).ToList()
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.OK)
-                Type(dgv, 3, 0, "Voltage A")
+                SettingsTests.Enter(dgv, 3, 0, "Voltage A")
                 frm.RegisterBtn.PerformClick()
-                Type(dgv, 3, 0, "")
-                Type(dgv, 0, 0, "Voltage X")
-                Type(dgv, 0, 5, "0.5")
+                SettingsTests.Enter(dgv, 3, 0, "")
+                SettingsTests.Enter(dgv, 0, 0, "Voltage X")
+                SettingsTests.Enter(dgv, 0, 5, "0.5")
                 frm.RegisterBtn.PerformClick()
                 Assert.Equal({gClsStrings.GetStrings("ID0902015")}, driver.Texts)
             End Using

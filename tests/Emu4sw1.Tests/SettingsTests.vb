@@ -115,10 +115,7 @@ Public Class SettingsTests
             End Using
 
             For Each strSlave As String In {"0", "256"}
-                frm.dgvList.CurrentCell = frm.dgvList.Rows(1).Cells(1)
-                frm.dgvList.BeginEdit(True)
-                frm.dgvList.EditingControl.Text = strSlave
-                frm.dgvList.CurrentCell = frm.dgvList.Rows(1).Cells(0)
+                Enter(frm.dgvList, 1, 1, strSlave)
                 Assert.Equal("2", frm.dgvList.Rows(1).Cells(1).Value)
             Next
             frm.Close()
