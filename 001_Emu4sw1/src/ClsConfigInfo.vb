@@ -692,11 +692,12 @@ Public Class ClsConfigInfo
                     Dim strNodeName As String = ""
                     Dim strPath1 As String = ""
                     Dim strTerm As StringBuilder = New StringBuilder
-                    ' The values are inserted into the markup as they are. A value containing
-                    ' "<" or "&" makes LoadXml throw, and the method returns False. The new
-                    ' terminal gets an empty Points element, which ChkTerminalTags requires.
+                    ' The name is escaped for the markup; the other values are inserted as
+                    ' they are. A value containing "<" or "&" among those makes LoadXml throw,
+                    ' and the method returns False. The new terminal gets an empty Points
+                    ' element, which ChkTerminalTags requires.
                     strTerm.Append("<Terminal id=""").Append(strId).Append(""">")
-                    strTerm.Append("  <Name>").Append(strNmae).Append("</Name>")
+                    strTerm.Append("  <Name>").Append(System.Security.SecurityElement.Escape(strNmae)).Append("</Name>")
                     strTerm.Append("  <SlaveAddress>").Append(strSlaveAdd).Append("</SlaveAddress>")
                     strTerm.Append("  <ModelCode>").Append(strModelCode).Append("</ModelCode>")
                     strTerm.Append("    <Points>")
@@ -901,14 +902,14 @@ Public Class ClsConfigInfo
                         ' next load.
                         Dim strPointFirst As StringBuilder = New StringBuilder
                         strPointFirst.Append("  <Point id=""").Append(strPointId).Append(""">")
-                        strPointFirst.Append("    <Name>").Append(strName).Append("</Name>")
+                        strPointFirst.Append("    <Name>").Append(System.Security.SecurityElement.Escape(strName)).Append("</Name>")
                         ' "0" is written here whatever strMeasureId holds; ChkTerminals
                         ' requires exactly "0" for points of a "0000" terminal.
                         strPointFirst.Append("    <MeasureItemId>0</MeasureItemId>")
                         strPointFirst.Append("    <RegisterAddress>").Append(strRegAdr).Append("</RegisterAddress>")
                         strPointFirst.Append("    <RegisterLength>").Append(strRegLen).Append("</RegisterLength>")
                         strPointFirst.Append("    <MeasureType>").Append(strMeaType).Append("</MeasureType>")
-                        strPointFirst.Append("    <Unit>").Append(strUnit).Append("</Unit>")
+                        strPointFirst.Append("    <Unit>").Append(System.Security.SecurityElement.Escape(strUnit)).Append("</Unit>")
                         strPointFirst.Append("    <Multiplier>").Append(strMultiplier).Append("</Multiplier>")
                         strPointFirst.Append("    <NumDecimalPlace>").Append(strDecimal).Append("</NumDecimalPlace>")
                         strPointFirst.Append("    <MaximumCountValue>").Append(strMaxCntVal).Append("</MaximumCountValue>")
@@ -923,7 +924,7 @@ Public Class ClsConfigInfo
                         ' NumDecimalPlace and CircuitNo. That covers the tags ChkPointTags can
                         ' require for models other than "0000".
                         strPointSecond.Append("  <Point id=""").Append(strPointId).Append(""">")
-                        strPointSecond.Append("    <Name>").Append(strName).Append("</Name>")
+                        strPointSecond.Append("    <Name>").Append(System.Security.SecurityElement.Escape(strName)).Append("</Name>")
                         strPointSecond.Append("    <MeasureItemId>").Append(strMeasureId).Append("</MeasureItemId>")
                         strPointSecond.Append("    <Multiplier>").Append(strMultiplier).Append("</Multiplier>")
                         strPointSecond.Append("    <NumDecimalPlace>").Append(strDecimal).Append("</NumDecimalPlace>")
