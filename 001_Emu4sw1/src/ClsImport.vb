@@ -16,7 +16,7 @@ Public Class ClsImport
         ' early exit leaves the current settings untouched.
         Dim clsConfig As New ClsConfigInfo
         Dim exErr As New Exception
-        ' Any exception ends the import with no message. The global settings change only if the
+        ' Any exception ends the import with an error message. The global settings change only if the
         ' final assignment was reached.
         Try
             '-------------------------------
@@ -90,6 +90,8 @@ Public Class ClsImport
             '-------------------------------
             gClsConfigInfo = clsConfig
         Catch ex As Exception
+            MessageBox.Show(ex.Message, gClsStrings.GetApplicationTitle(), _
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
