@@ -78,7 +78,7 @@ Public Class ClsMeasuringData
             Dim mLatest As Object = Nothing
             ' Empty or Nothing results become a new Object, so callers never receive Nothing.
             If Me.firstValue.Count >= 4 Then
-                mLatest = Me.firstValue.Item(1)
+                mLatest = Me.firstValue.Item(Me.firstValue.Count - 1)
             ElseIf 1 <= Me.secondValue.Count Then
                 mLatest = Me.secondValue.Item(Me.secondValue.Count - 1)
             End If
@@ -96,8 +96,7 @@ Public Class ClsMeasuringData
     '
     Public Sub dataIncrement(ByVal isInstantValueData As Boolean, ByVal readingData() As Double, ByVal readingTime As String)
 
-        ' readingData needs at least eight elements, because indexes up to 7 are read before
-        ' Length is checked.
+        ' readingData with fewer than eight elements contributes only its first two values.
         Dim data() As Double = readingData
         Dim tempReadingData() As Double
 
@@ -110,7 +109,7 @@ Public Class ClsMeasuringData
 
         ' Even positions go to firstValue and odd positions go to secondValue. For example,
         ' {a,b,c,d,e,f,g,h} adds a,c,e,g to firstValue and b,d,f,h to secondValue.
-        tempReadingData = New Double() {data(0), data(2), data(4), data(6)}
+        tempReadingData = If(data.Length >= 8, New Double() {data(0), data(2), data(4), data(6)}, New Double() {data(0)})
 
         If isInstantValueData = True Then
             If data.Length >= 8 Then
@@ -124,7 +123,7 @@ Public Class ClsMeasuringData
 
         Call countAndSet()
 
-        tempReadingData = New Double() {data(1), data(3), data(5), data(7)}
+        tempReadingData = If(data.Length >= 8, New Double() {data(1), data(3), data(5), data(7)}, New Double() {data(1)})
         If 8 > data.Length Then
             tempReadingData = New Double() {data(1)}
         End If
