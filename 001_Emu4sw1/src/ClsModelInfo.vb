@@ -705,15 +705,15 @@ Public Class ClsModelInfo
 
                         'SubItemの場合
                         isNodePass = False
-                        ' The list is created once per Item, so a tag added for one SubItem
-                        ' stays required for every later SubItem of the same Item.
-                        Dim tags As New List(Of String)
-                        tags.AddRange(New String() {C_CONFIGITEMS_NAME, _
-                                                    C_CONFIGITEMS_REGADR, _
-                                                    C_CONFIGITEMS_REGLEN, _
-                                                    C_CONFIGITEMS_SETTYPE})
 
                         For j As Integer = 0 To arSubItemId.Count - 1 Step 1
+                            ' The list is created once per SubItem, so a tag added for one
+                            ' SubItem is not required for later SubItems of the same Item.
+                            Dim tags As New List(Of String)
+                            tags.AddRange(New String() {C_CONFIGITEMS_NAME, _
+                                                        C_CONFIGITEMS_REGADR, _
+                                                        C_CONFIGITEMS_REGLEN, _
+                                                        C_CONFIGITEMS_SETTYPE})
                             bLock = ChkConfigSubItemId(arSubItemId.Item(j))
                             If (False = bLock) Then
                                 Exit Function
@@ -2499,7 +2499,7 @@ Public Class ClsModelInfo
                     dblMin = dblCurDef * (dblMin / 100.0)
                     dblMax = dblCurDef * (dblMax / 100.0)
                     If False = strSpecifiedRange.Equals("") Then
-                        dbl3th = dblCurDef * dblCurMul * (Double.Parse(strSpecifiedRange) / 100.0)
+                        dbl3th = dblCurDef * (Double.Parse(strSpecifiedRange) / 100.0)
                     End If
                     blnResult = ChkRange(strSpecifiedRange, dblMin, dblMax, dbl3th, dblDefValue)
 

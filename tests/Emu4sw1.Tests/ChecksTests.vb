@@ -41,11 +41,15 @@ Public Class ChecksTests
         File.WriteAllText(Path.Combine(strModels, "00B0.xml"), ProgramFolder.C_MODEL_0001.Replace("<MultiplierId>1</MultiplierId>", "<MultiplierId>2</MultiplierId>"))
         File.WriteAllText(Path.Combine(strModels, "00B1.xml"), ProgramFolder.C_MODEL_0001.Replace("<ConfigItems>", "<ConfigItemz>").Replace("</ConfigItems>", "</ConfigItemz>"))
         File.WriteAllText(Path.Combine(strModels, "00B2.xml"), ProgramFolder.C_MODEL_0001.Replace("<RegisterAddress>100<", "<RegisterAddress>65536<"))
+        ' A list SubItem after a numeric one needs no Minimum and Maximum.
+        File.WriteAllText(Path.Combine(strModels, "00C0.xml"), ProgramFolder.C_MODEL_0001.Replace("<Unit>A</Unit></SubItem>", _
+            "<Unit>A</Unit></SubItem><SubItem id=""2""><Name>Mode</Name><RegisterAddress>12</RegisterAddress><RegisterLength>1</RegisterLength><SetType>0</SetType>" & _
+            "<DefaultValue>0</DefaultValue><Unit /><ListItems><ListItem id=""1""><Display>Normal</Display><Value>0</Value></ListItem></ListItems></SubItem>"))
 
         Dim clsModels As New ClsModelInfo()
         clsModels.ReadFileData(strModels)
 
-        Assert.Equal({"0001", "00A0", "00A1", "00A2", "00A3", "00A4", "00A5", "00A6", "00A7", "00A8", "00A9"}, _
+        Assert.Equal({"0001", "00A0", "00A1", "00A2", "00A3", "00A4", "00A5", "00A6", "00A7", "00A8", "00A9", "00C0"}, _
                      clsModels.GetModels().Cast(Of String()).Select(Function(m) m(0)))
     End Sub
 
