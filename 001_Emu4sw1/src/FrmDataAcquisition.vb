@@ -73,7 +73,7 @@ Public Class FrmDataAcquisition
 
     Private Sub butStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butStart.Click
         '開始
-        Dim newTime As DateTime = New DateTime
+        Dim newTime As DateTime = Now
         Try
 
             If rdoMinute.Checked = True Then
@@ -81,13 +81,13 @@ Public Class FrmDataAcquisition
                 ' Seconds are dropped so requests fall on minute boundaries: started at 10:23:45,
                 ' the first request is at 10:24:00.
                 newTime = New DateTime( _
-                    Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, 0)
+                    newTime.Year, newTime.Month, newTime.Day, newTime.Hour, newTime.Minute, 0)
                 gdtNextReqAcquisitionTime = newTime.AddMinutes(1)
             Else
                 gstrTaskCyc = "1H"
                 ' Hourly start at 10:23:45 gives a first request at 11:00:00.
                 newTime = New DateTime( _
-                    Now.Year, Now.Month, Now.Day, Now.Hour, 0, 0)
+                    newTime.Year, newTime.Month, newTime.Day, newTime.Hour, 0, 0)
                 gdtNextReqAcquisitionTime = newTime.AddHours(1)
             End If
 
