@@ -48,15 +48,15 @@ Public Class FrmLanguageId
             cultureLcid = oCulInfo.LCID
             StrLanguage = mGetLanguageText(cultureLcid.ToString)
 
-            ' Falls back from the system culture to English (1033), then to the first name in the
-            ' sorted list.
+        End If
+
+        ' Falls back from the saved language or the system culture to English (1033), then to
+        ' the first name in the sorted list.
+        If Not Search_LCID_Text(StrLanguage) Then
+
+            StrLanguage = mGetLanguageText("1033")
             If Not Search_LCID_Text(StrLanguage) Then
-
-                StrLanguage = mGetLanguageText("1033")
-                If Not Search_LCID_Text(StrLanguage) Then
-                    StrLanguage = cmbLanguage.Items.Item(0).ToString
-                End If
-
+                StrLanguage = cmbLanguage.Items.Item(0).ToString
             End If
 
         End If
@@ -172,8 +172,8 @@ Public Class FrmLanguageId
             tmpLcid = ""        'LCID一時格納 初期化 
             cmbLanguage.Items.Clear()       'コンボボックスをクリア
 
-            ' This is resolved against the current working directory, not the executable folder.
-            strLCTpath = Path.Combine(Directory.GetCurrentDirectory(), "Language")
+            ' This is resolved against the executable folder, not the current working directory.
+            strLCTpath = Path.Combine(My.Application.Info.DirectoryPath, "Language")
 
             '起動パス下Languageフォルダにある言語フォルダの一覧を取得
             strDir = Directory.GetDirectories(strLCTpath, "*", SearchOption.TopDirectoryOnly)

@@ -83,10 +83,10 @@ Public Class FrmOutputReport
                 ListBox_Style.Items.Clear()
 
                 mFolderPath = ""
-                ' The path is built from the current directory, not the executable's folder. For
-                ' example: <current dir>\Language\<LCID>\MasterData\Monthly. The same path goes to
+                ' The path is built from the executable's folder, for example
+                ' <exe dir>\Language\<LCID>\MasterData\Monthly. The same path goes to
                 ' FrmMakeReport, so it must stay the folder the list was read from.
-                mFolderPath = System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "Language")
+                mFolderPath = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Language")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, gClsLanguage.GetLCID)
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "MasterData")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "Monthly")
@@ -124,7 +124,7 @@ Public Class FrmOutputReport
                 ListBox_Style.Items.Clear()
 
                 mFolderPath = ""
-                mFolderPath = System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "Language")
+                mFolderPath = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Language")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, gClsLanguage.GetLCID)
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "MasterData")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "Daily")
@@ -158,7 +158,7 @@ Public Class FrmOutputReport
                 ListBox_Style.Items.Clear()
 
                 mFolderPath = ""
-                mFolderPath = System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "Language")
+                mFolderPath = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Language")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, gClsLanguage.GetLCID)
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "MasterData")
                 mFolderPath = System.IO.Path.Combine(mFolderPath, "Detailed")

@@ -257,16 +257,15 @@ Public Class FrmMakeReport
                 FullFileName = ""
 
                 ' Detailed reports read one-minute logs; monthly and daily reports both read
-                ' hourly logs. The LogData folder is taken relative to the current working
-                ' directory.
+                ' hourly logs. The LogData folder is taken from the executable folder.
                 If Me.mType = E_REPORT_TYPE.E_DETAILED Then
                     'フルパスをFileExistsで検索
-                    FullFileName = IO.Path.Combine(IO.Directory.GetCurrentDirectory, "LogData")
+                    FullFileName = IO.Path.Combine(My.Application.Info.DirectoryPath, "LogData")
                     FullFileName = IO.Path.Combine(FullFileName, "1MIN")
                     FullFileName = IO.Path.Combine(FullFileName, String.Format(C_FILE_NAME_FORMAT_1MIN, tmpSeaech))
                 Else
                     'フルパスをFileExistsで検索
-                    FullFileName = IO.Path.Combine(IO.Directory.GetCurrentDirectory, "LogData")
+                    FullFileName = IO.Path.Combine(My.Application.Info.DirectoryPath, "LogData")
                     FullFileName = IO.Path.Combine(FullFileName, "1HOUR")
                     FullFileName = IO.Path.Combine(FullFileName, String.Format(C_FILE_NAME_FORMAT_1HOUR, tmpSeaech))
                 End If

@@ -97,8 +97,8 @@ Public Class ClsLastResult
         Dim i As Integer = 0
         Try
 
-            ' The path is relative, so it resolves against the current working directory.
-            If Not System.IO.File.Exists("LastResult.csv") Then
+            ' The file is read from the executable folder.
+            If Not System.IO.File.Exists(Path.Combine(My.Application.Info.DirectoryPath, C_FNAM_LASTRESULT)) Then
                 Return 1
             Else
                 ' Rows from an earlier read are dropped first. A read that fails part way keeps
@@ -108,7 +108,7 @@ Public Class ClsLastResult
                 Dim strItems() As String
                 Dim dtmTime As DateTime
 
-                srLast = New StreamReader("LastResult.csv", Encoding.GetEncoding(C_FILE_ENCODING))
+                srLast = New StreamReader(Path.Combine(My.Application.Info.DirectoryPath, C_FNAM_LASTRESULT), Encoding.GetEncoding(C_FILE_ENCODING))
                 Do While srLast.EndOfStream = False
                     Dim strstrDataString As String = srLast.ReadLine
 

@@ -69,6 +69,8 @@ Public Class ReportTests
     <Fact>
     Public Sub DailyReportGivesTheUsePerHourAcrossTheCounterWrap()
         PrepareLogs()
+        ' Logs are found in the program's folder when it was started from another one.
+        Directory.SetCurrentDirectory(Path.GetTempPath())
         Dim strMessages As List(Of String) = CreateReport(Function(frm) frm.RB_Daily, New Date(2026, 12, 1))
         Assert.Empty(strMessages)
         Dim lstRows As List(Of String) = ReportRows()

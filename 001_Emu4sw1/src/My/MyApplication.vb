@@ -36,7 +36,7 @@ Namespace My
                 gClsModelInfo = New ClsModelInfo()
                 gClsLanguage = New ClsLanguage()
 
-                strCurrentDir = Directory.GetCurrentDirectory()
+                strCurrentDir = My.Application.Info.DirectoryPath
                 strLanguageSetPath = Path.Combine(strCurrentDir, "Language.set")
                 ' Result 1 asks the user for a language and saves the choice. Result 2 falls back
                 ' to LCID "0409". Any other result keeps the LCID gClsLanguage already holds.
