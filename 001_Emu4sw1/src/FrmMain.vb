@@ -263,83 +263,94 @@ Public Class FrmMain
             Call Me.Initialize(C_INIT_TYPE_ALL)
 
             While (True)
-                If (mblnDataReqAcquisitionFlg Or mblnRealTimeMonitoringFlg) Then 'データ収集中の場合
-                    'キャンセル確認
-                    If Me.bgwAcquisition.CancellationPending Then
-                        Exit Sub
-                    End If
+                Try
+                    If (mblnDataReqAcquisitionFlg Or mblnRealTimeMonitoringFlg) Then 'データ収集中の場合
+                        'キャンセル確認
+                        If Me.bgwAcquisition.CancellationPending Then
+                            Exit Sub
+                        End If
 
-                    ' Settings changed elsewhere are reloaded only here, on a pass where
-                    ' acquisition or monitoring is active.
-                    If (gblnSetteiEndFlg) Then
-                        Call Me.Initialize(C_INIT_TYPE_CONFIG)
-                        gblnSetteiEndFlg = False
-                    End If
+                        ' Settings changed elsewhere are reloaded only here, on a pass where
+                        ' acquisition or monitoring is active.
+                        If (gblnSetteiEndFlg) Then
+                            gblnSetteiEndFlg = False
+                            Call Me.Initialize(C_INIT_TYPE_CONFIG)
+                        End If
 
-                    '開始時刻更新
-                    mMeasureDate = Now
+                        '開始時刻更新
+                        mMeasureDate = Now
 
-                    'データ要求収集中でリアルタイムモニタリングではない場合
-                    If (mblnDataReqAcquisitionFlg And (Not (mblnRealTimeMonitoringFlg))) Then
-                        '次回要求収集時刻を過ぎていない場合
-                        If (mMeasureDate < gdtNextReqAcquisitionTime) Then
-                            '1秒待機
+                        'データ要求収集中でリアルタイムモニタリングではない場合
+                        If (mblnDataReqAcquisitionFlg And (Not (mblnRealTimeMonitoringFlg))) Then
+                            '次回要求収集時刻を過ぎていない場合
+                            If (mMeasureDate < gdtNextReqAcquisitionTime) Then
+                                '1秒待機
+                                Threading.Thread.Sleep(1000)
+                                Continue While
+                            End If
+                        End If
+
+                        'パラメータ取得
+                        If (Not (GetParameter())) Then
                             Threading.Thread.Sleep(1000)
                             Continue While
                         End If
-                    End If
 
-                    'パラメータ取得
-                    If (Not (GetParameter())) Then
-                        Threading.Thread.Sleep(1000)
-                        Continue While
-                    End If
-
-                    '通信開始
-                    If (Not (StartConnection())) Then
-                        ' The schedule is left unchanged, so a failed connection is retried after
-                        ' one second for the same period.
-                        EndConnection()
-                        Threading.Thread.Sleep(1000)
-                        Continue While
-                    End If
-
-                    '測定データ取得
-                    GetMeasureData()
-
-                    '通信終了
-                    EndConnection()
-
-                    'データ収集中で次回収集時不明が現在時刻より前の場合
-                    If (gdtNextReqAcquisitionTime < mMeasureDate And mblnDataReqAcquisitionFlg) Then
-                        '測定データを測定データファイルに出力する
-                        If (Not (ExportMeasureFile())) Then
-                            ' A failed write still advances the schedule, so that period is
-                            ' skipped rather than retried, and the last-result file is not
-                            ' written.
-                            UpdateNextReqAcquisitionTime()
+                        '通信開始
+                        If (Not (StartConnection())) Then
+                            ' The schedule is left unchanged, so a failed connection is retried after
+                            ' one second for the same period.
+                            EndConnection()
+                            Threading.Thread.Sleep(1000)
                             Continue While
                         End If
-                        '最終結果を最終結果ファイルに出力する
-                        If (Not (ExportLastResultFIle())) Then
-                            UpdateNextReqAcquisitionTime()
-                            Continue While
+
+                        '測定データ取得
+                        Try
+                            GetMeasureData()
+                        Finally
+                            '通信終了
+                            EndConnection()
+                        End Try
+
+                        'キャンセル確認
+                        If Me.bgwAcquisition.CancellationPending Then
+                            Exit Sub
                         End If
-                        'データ収集要求時刻の更新
-                        UpdateNextReqAcquisitionTime()
+
+                        'データ収集中で次回収集時不明が現在時刻より前の場合
+                        If (gdtNextReqAcquisitionTime < mMeasureDate And mblnDataReqAcquisitionFlg) Then
+                            '測定データを測定データファイルに出力する
+                            If (Not (ExportMeasureFile())) Then
+                                ' A failed write still advances the schedule, so that period is
+                                ' skipped rather than retried, and the last-result file is not
+                                ' written.
+                                UpdateNextReqAcquisitionTime()
+                                Continue While
+                            End If
+                            '最終結果を最終結果ファイルに出力する
+                            If (Not (ExportLastResultFIle())) Then
+                                UpdateNextReqAcquisitionTime()
+                                Continue While
+                            End If
+                            'データ収集要求時刻の更新
+                            UpdateNextReqAcquisitionTime()
+                        End If
+                    Else
+                        'キャンセル確認
+                        If Me.bgwAcquisition.CancellationPending Then
+                            Exit Sub
+                        End If
+                        '1秒待機
+                        Threading.Thread.Sleep(1000)
                     End If
-                Else
                     'キャンセル確認
                     If Me.bgwAcquisition.CancellationPending Then
                         Exit Sub
                     End If
-                    '1秒待機
+                Catch ex As Exception
                     Threading.Thread.Sleep(1000)
-                End If
-                'キャンセル確認
-                If Me.bgwAcquisition.CancellationPending Then
-                    Exit Sub
-                End If
+                End Try
             End While
         Catch ex As Exception
 
@@ -450,7 +461,9 @@ Public Class FrmMain
 
 
             '最新データを格納するハッシュテーブルクリア
-            garCurrentValue.Clear()
+            SyncLock garCurrentValue
+                garCurrentValue.Clear()
+            End SyncLock
 
             '測定クラスのインスタンス生成
             mClsCommTerminal = New ClsCommTerminal
@@ -612,7 +625,7 @@ Public Class FrmMain
                                         ' the multiplier text, so an exponent of -2 gives "0.01"
                                         ' and two places, while 0 or more gives "1", "10", "1000"
                                         ' and no places.
-                                        strSplitStr = prMeasuringData.Multiplier.Split(New Char() {"."c})
+                                        strSplitStr = prMeasuringData.Multiplier.Split(New String() {Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator}, StringSplitOptions.None)
                                         If (1 < strSplitStr.Length) Then
                                             prMeasuringData.NumDecimalPlace = strSplitStr(1).Length.ToString
                                         Else
@@ -664,13 +677,15 @@ Public Class FrmMain
                 mMeasureDatas.Add(prMeasuringData)
 
                 '最新データリストにデータを格納する
-                iRet = garCurrentValue.IndexOfKey(prTerminal.SlaveAddress.PadLeft(4) & strPointRegAddr.PadLeft(8))
-                '既に存在する場合は削除
-                If (Not (iRet < 0)) Then
-                    garCurrentValue.RemoveAt(iRet)
-                End If
+                SyncLock garCurrentValue
+                    iRet = garCurrentValue.IndexOfKey(prTerminal.SlaveAddress.PadLeft(4) & strPointRegAddr.PadLeft(8))
+                    '既に存在する場合は削除
+                    If (Not (iRet < 0)) Then
+                        garCurrentValue.RemoveAt(iRet)
+                    End If
 
-                garCurrentValue.Add(prTerminal.SlaveAddress.PadLeft(4) & strPointRegAddr.PadLeft(8), prMeasuringData)
+                    garCurrentValue.Add(prTerminal.SlaveAddress.PadLeft(4) & strPointRegAddr.PadLeft(8), prMeasuringData)
+                End SyncLock
 
                 prResultRes = New ClsResultItem
                 ' Any result other than exactly the success text marks the point as failed.
@@ -815,7 +830,9 @@ Public Class FrmMain
 
     Public Sub RealTimeMonitoringStart()
         '最新データを格納するハッシュテーブルクリア
-        garCurrentValue.Clear()
+        SyncLock garCurrentValue
+            garCurrentValue.Clear()
+        End SyncLock
 
         '測定中状態にする
         mblnRealTimeMonitoringFlg = True

@@ -710,22 +710,24 @@ Module MdlCommon
             ' to 8, padded with spaces. "1" and "100" give "   1     100". Longer inputs are not
             ' cut, and the key must match the keys of garCurrentValue exactly.
             strKeyWK = strSlaveAddr.PadLeft(C_KEY_SLVADDR) & strRegAddr.PadLeft(C_KEY_REGADDR)
-            iIdx = garCurrentValue.IndexOfKey(strKeyWK)
-            If 0 <= iIdx Then
-                With garCurrentValue.Values(iIdx)
-                    ' An empty value falls back to the ComResult text.
-                    If .Value.Equals("") Then
-                        strMeasureValue = .ComResult
-                    Else
-                        strMeasureValue = .Value
-                    End If
+            SyncLock garCurrentValue
+                iIdx = garCurrentValue.IndexOfKey(strKeyWK)
+                If 0 <= iIdx Then
+                    With garCurrentValue.Values(iIdx)
+                        ' An empty value falls back to the ComResult text.
+                        If .Value.Equals("") Then
+                            strMeasureValue = .ComResult
+                        Else
+                            strMeasureValue = .Value
+                        End If
 
-                    strDTime = .AcquisitionDate
-                    intNumDecimalPlace = .NumDecimalPlace
+                        strDTime = .AcquisitionDate
+                        intNumDecimalPlace = .NumDecimalPlace
 
-                    blnDataFound = True
-                End With
-            End If
+                        blnDataFound = True
+                    End With
+                End If
+            End SyncLock
 
 
         Catch ex As Exception
