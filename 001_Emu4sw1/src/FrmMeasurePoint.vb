@@ -734,7 +734,7 @@ Public Class FrmMeasurePoint
                                 Return
                             End If
 
-                            If editedValue.IndexOf(Convert.ToChar(".")) > 0 Then
+                            If editedValue.IndexOf(Convert.ToChar(".")) >= 0 Then
                                 e.Handled = True
                                 Return
                             End If
