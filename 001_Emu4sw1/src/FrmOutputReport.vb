@@ -302,6 +302,7 @@ Public Class FrmOutputReport
             _frmMakeReport.Dispose()
             Me.Enabled = True
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Finally
             ' Re-enabling here keeps the form usable even when building or showing FrmMakeReport
             ' throws.
