@@ -1509,8 +1509,7 @@ Public Class FrmMeasurePoint
     ''' </remarks>
     Private Sub ExportCSVBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCSVBtn.Click
         ' Writes the grid as shown: the header, then all MaxPoints rows, with blank rows included
-        ' as bare commas. Values are written as they stand, without quoting, so a comma inside a
-        ' name adds a field.
+        ' as bare commas. A value holding a comma, quote or line break is quoted.
         Try
 
             Dim sfd As New SaveFileDialog
@@ -1561,12 +1560,12 @@ Public Class FrmMeasurePoint
                     For idxCol = 0 To ColumnNo.registers
                         Select Case idxCol
                             Case 0
-                                strBuilderCsv.Append(MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString())
+                                strBuilderCsv.Append(EscapeCsvField(MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString()))
                             Case 10
                                 '改行
-                                strBuilderCsv.Append("," + MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString() + vbCrLf)
+                                strBuilderCsv.Append("," + EscapeCsvField(MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString()) + vbCrLf)
                             Case Else
-                                strBuilderCsv.Append("," + MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString())
+                                strBuilderCsv.Append("," + EscapeCsvField(MeasurePointDataGrid.Rows(idxRow).Cells(idxCol).Value.ToString()))
                         End Select
                     Next
                 Next

@@ -899,6 +899,7 @@ Public Class FrmTerminalRegistration
 
                 ' データ取得スレッド開始
                 If btnChoice = 1 Then
+                    btnChoice = -1
                     FrmMain.DataReqAcquisitionThreadStart()
                 End If
 
@@ -915,6 +916,13 @@ Public Class FrmTerminalRegistration
             End If
 
         Catch ex As Exception
+            ' 停止したデータ取得スレッドを再開する
+            If btnChoice = 1 Then
+                FrmMain.DataReqAcquisitionThreadStart()
+            End If
+            MessageBox.Show(ex.Message, mAppTitle, _
+                            MessageBoxButtons.OK, _
+                            MessageBoxIcon.Error)
         Finally
             Me.Enabled = True
         End Try
@@ -1669,6 +1677,7 @@ Public Class FrmTerminalRegistration
                         Else
                             Value = dgvList.Rows(intRow).Cells(intCol).Value.ToString
                         End If
+                        Value = EscapeCsvField(Value)
                         Select Case intCol
                             Case 0
                                 sbBuff.Append(Value)

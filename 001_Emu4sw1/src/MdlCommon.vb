@@ -355,6 +355,16 @@ Module MdlCommon
         Return CType(sz.Width, Integer)
     End Function
 
+    ''' <summary>CSVフィールドの整形（RFC4180）：カンマ、引用符、改行を含む値を引用符で囲む</summary>
+    ''' <param name="value">セルのテキスト</param>
+    ''' <returns>整形後のテキスト</returns>
+    Public Function EscapeCsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
+
     ''' <summary>コンボボックスセルの選択肢（DataSource）から、値が一致する項目の表示名を取得する</summary>
     ''' <param name="cell">対象のセル</param>
     ''' <param name="value">セルの値</param>

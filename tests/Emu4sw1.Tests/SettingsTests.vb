@@ -77,6 +77,7 @@ Public Class SettingsTests
             frm.Show()
             SetRow(frm, 0, "Meter A", "1", "PM-1")
             SetRow(frm, 1, "Meter B", "2", GenericModel)
+            SetRow(frm, 2, "Pump & Fan, East", "3", GenericModel)
             Using driver As New FormDriver(Sub(box) box.DialogResult = DialogResult.No)
                 frm.btnEntry.PerformClick()
                 Assert.Equal({gClsStrings.GetStrings("ID0702006")}, driver.Texts)
@@ -92,10 +93,11 @@ Public Class SettingsTests
         Assert.False(File.Exists(strLog))
         Dim clsSaved As New ClsConfigInfo()
         Assert.True(clsSaved.ReadFileData(ConfigFile))
-        Assert.Equal({"1", "2"}, clsSaved.GetTerminalIdList().Cast(Of String))
+        Assert.Equal({"1", "2", "3"}, clsSaved.GetTerminalIdList().Cast(Of String))
         Assert.Equal({"Meter A", "1", "0001"}, clsSaved.GetTerminal("1", "").Cast(Of String).Take(3))
         Assert.Equal({"Meter B", "2", "0000"}, clsSaved.GetTerminal("2", "").Cast(Of String).Take(3))
-        Assert.Equal({"Meter A,1,-,PM-1", "Meter B,2,-," & GenericModel}, File.ReadAllLines(strCsv).Skip(1).Take(2))
+        Assert.Equal("Pump & Fan, East", clsSaved.GetTerminal("3", "")(0))
+        Assert.Equal({"Meter A,1,-,PM-1", "Meter B,2,-," & GenericModel, """Pump & Fan, East"",3,-," & GenericModel}, File.ReadAllLines(strCsv).Skip(1).Take(3))
     End Sub
 
     <Fact>
