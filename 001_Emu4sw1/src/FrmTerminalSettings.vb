@@ -1447,6 +1447,8 @@ Public Class FrmTerminalSettings
             End If
         Catch ex As Exception
             DebugWriteLineEx(ex)
+            txtResult.Text = gClsStrings.GetStrings("ID0802006") & " : " & ex.Message
+            MessageBox.Show(ex.Message, mAppTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ClsCommTerminal.StopCommunication()
             mfrmTerminalSettingLoading.Close()
@@ -1635,6 +1637,8 @@ Public Class FrmTerminalSettings
             mChangeFlag = False
         Catch ex As Exception
             DebugWriteLineEx(ex)
+            txtResult.Text = gClsStrings.GetStrings("ID0802006") & " : " & ex.Message
+            MessageBox.Show(ex.Message, mAppTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ClsCommTerminal.StopCommunication()
             mfrmTerminalSettingLoading.Close()
@@ -2306,7 +2310,7 @@ Public Class FrmTerminalSettings
                         Else
                             ' EditedFormattedValue writes a combo box's display text instead of
                             ' its stored value.
-                            celValue = dgvList.Rows(idgRow).Cells(idgColumn).EditedFormattedValue.ToString
+                            celValue = EscapeCsvField(dgvList.Rows(idgRow).Cells(idgColumn).EditedFormattedValue.ToString)
 
                         End If
 
