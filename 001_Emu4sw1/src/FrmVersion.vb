@@ -13,7 +13,7 @@ Public Class FrmVersion
 			lblProductName.Font = New Font(lblProductName.Font.FontFamily, lblProductName.Font.Size + 2)
 			lblVersion.Text &= " " & My.Application.Info.Version.Major & "." _
 								& My.Application.Info.Version.Minor & "." _
-								& My.Application.Info.Version.Revision
+								& My.Application.Info.Version.Build
 			lblCopyRight.Text = My.Application.Info.Copyright
 
 		Catch ex As Exception
