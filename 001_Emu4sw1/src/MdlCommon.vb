@@ -459,8 +459,8 @@ Module MdlCommon
         Dim m_smi As MdlCommon.S_MAINUNIT_ITEMS
         Dim UseAddrTemp As Integer
 
-        ' UseAddrTemp is only set on the last step, so any failure here returns 0. Failures
-        ' include a non-numeric part after the separator and an unknown model.
+        ' UseAddrTemp is only set on the last step, and any failure here is passed on to the
+        ' caller. Failures include a non-numeric part after the separator and an unknown model.
         Try
 
             'Get Circuit Num of sub-unit 
@@ -500,7 +500,7 @@ Module MdlCommon
             UseAddrTemp = CInt(strMainUseAddr) + iSubSumCurcuitNum
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return UseAddrTemp
