@@ -121,6 +121,8 @@ Namespace My
                 garCurrentValue.Clear()
                 SetSubInfoFromFile()
             Catch ex As Exception
+                MessageBox.Show(ex.Message & vbCrLf & "Cannot start-up.", "Data Acquisition Software", MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                e.Cancel = True
             Finally
                 ' Runs whether the loading steps succeed or throw, so the loading form never stays
                 ' open.
