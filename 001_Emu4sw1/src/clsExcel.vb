@@ -281,6 +281,7 @@ Public Class ClsExcel
     Public Function SheetAdd(ByVal add_sheet_name As String, ByVal after_sheet_name As String) As Boolean
         Dim sheets As Object = Nothing
         Dim sheet As Object = Nothing
+        Dim after_sheet As Object = Nothing
 
         If IsNothing(mExcelApp) Then
             Return False
@@ -288,8 +289,9 @@ Public Class ClsExcel
 
         Try
             sheets = mExcelApp.Sheets
-            ' Add inserts the new sheet before the active sheet, and the new sheet becomes active.
-            sheet = sheets.add
+            ' Add inserts the new sheet after the named sheet, and the new sheet becomes active.
+            after_sheet = sheets.Item(after_sheet_name)
+            sheet = sheets.Add(After:=after_sheet)
 
             If IsNothing(sheet) Then Return False
 
@@ -306,6 +308,7 @@ Public Class ClsExcel
             Return False
 
         Finally
+            ReleaseComObject(after_sheet, "SheetInsert", "after_sheet")
             ReleaseComObject(sheet, "SheetInsert", "excel_worksheet")
             ReleaseComObject(sheets, "SheetInsert", "excel_sheets")
         End Try

@@ -130,10 +130,10 @@ Public Class ExcelSheets
         End Get
     End Property
 
-    ''' <summary>Adds a sheet before the active one and makes it active, as Excel does.</summary>
-    Public Function Add() As ExcelWorksheet
+    ''' <summary>Adds a sheet after the one given, else before the active one, and makes it active, as Excel does.</summary>
+    Public Function Add(Optional ByVal After As ExcelWorksheet = Nothing) As ExcelWorksheet
         Dim book As HSSFWorkbook = mWorkbook.Book
-        Dim intActive As Integer = book.ActiveSheetIndex
+        Dim intActive As Integer = If(After Is Nothing, book.ActiveSheetIndex, After.Index)
         Dim intNumber As Integer = Count + 1
         Do While book.GetSheetIndex("Sheet" & intNumber) >= 0
             intNumber += 1
