@@ -196,6 +196,7 @@ Public Class FrmMakeReport
             End If
 
         Catch ex As Exception
+            intResult = CInt(E_REPORT_RESULT.E_ERR_FORMAT)
 
         Finally
             '終了処理
