@@ -318,8 +318,8 @@ Public Class ClsCommTerminal
 
             result = RequestMessage(sendMsg, recvData, CInt(mstrCommTimeout), CInt(mstrCommRetry))
 
-            ' The result is an empty string on success, while cancelling, or when an exception is
-            ' caught.
+            ' The result is an empty string on success or while cancelling, and an error code when
+            ' an exception is caught.
             If mCancel = False Then
                 If result <> E_TERMINAL_RESULT.E_NORMAL Then
                     retErr = MakeErrCodeString(result)
@@ -327,6 +327,7 @@ Public Class ClsCommTerminal
             End If
 
         Catch ex As Exception
+            retErr = MakeErrCodeString(E_TERMINAL_RESULT.E_RUNTIME_ERR)
         End Try
 
         Return retErr
@@ -494,7 +495,8 @@ Public Class ClsCommTerminal
 
                             Case E_TERMINAL_RESULT.E_RESERR_FUNC, _
                                  E_TERMINAL_RESULT.E_RESERR_REGADR, _
-                                 E_TERMINAL_RESULT.E_RESERR_DATA
+                                 E_TERMINAL_RESULT.E_RESERR_DATA, _
+                                 E_TERMINAL_RESULT.E_RESERR_UNKNOWN
                             'エラー電文：上に返すためにリトライは行わない
                                 DebugWriteLine("エラー電文応答受信はリトライしない")
                                 Exit Do
@@ -540,6 +542,7 @@ Public Class ClsCommTerminal
     Private Shared Sub InitializeComm()
         Try
             'モードによって通信ポートの設定を変更する
+            RemoveHandler mCommPort.ErrorReceived, AddressOf OnErrorReceived
             AddHandler mCommPort.ErrorReceived, AddressOf OnErrorReceived
             Dim intWaitDataTime As Integer = Integer.Parse(mstrCommSendWait)
             ' This doubles as the end-of-frame gap: once at least one byte has arrived, a pause
