@@ -452,7 +452,7 @@ Public Class ClsConfigInfo
                     sbEnter.Append("<Terminal id=""" & strId & """>")
                     ' The new terminal gets an empty Points element so that ChkTerminalTags, which
                     ' requires Points, accepts it on the next load.
-                    sbEnter.Append("  <Name>" & strNmae & "</Name>")
+                    sbEnter.Append("  <Name>" & System.Security.SecurityElement.Escape(strNmae) & "</Name>")
                     sbEnter.Append("  <SlaveAddress>" & strSlaveAdd & "</SlaveAddress>")
                     sbEnter.Append("  <ModelCode>" & strModelCode & "</ModelCode>")
                     sbEnter.Append("    <Points>")
@@ -571,14 +571,14 @@ Public Class ClsConfigInfo
                         ' 文字列メモリ
                         Dim sbEnter As New StringBuilder
                         sbEnter.Append("  <Point id=""" & strPointId & """>")
-                        sbEnter.Append("    <Name>" & strName & "</Name>")
+                        sbEnter.Append("    <Name>" & System.Security.SecurityElement.Escape(strName) & "</Name>")
                         ' MeasureItemId is stored as 0 whatever strMeasureId holds. ChkTerminals
                         ' requires exactly "0" for points under model "0000".
                         sbEnter.Append("    <MeasureItemId>0</MeasureItemId>")
                         sbEnter.Append("    <RegisterAddress>" & strRegAdr & "</RegisterAddress>")
                         sbEnter.Append("    <RegisterLength>" & strRegLen & "</RegisterLength>")
                         sbEnter.Append("    <MeasureType>" & strMeaType & "</MeasureType>")
-                        sbEnter.Append("    <Unit>" & strUnit & "</Unit>")
+                        sbEnter.Append("    <Unit>" & System.Security.SecurityElement.Escape(strUnit) & "</Unit>")
                         sbEnter.Append("    <Multiplier>" & strMultiplier & "</Multiplier>")
                         sbEnter.Append("    <NumDecimalPlace>" & strDecimal & "</NumDecimalPlace>")
                         sbEnter.Append("    <MaximumCountValue>" & strMaxCntVal & "</MaximumCountValue>")
@@ -594,7 +594,7 @@ Public Class ClsConfigInfo
                         ' register fields, type, unit and maximum count passed in are dropped, and
                         ' ChkPointTags does not ask for them.
                         sbEnter.Append("  <Point id=""" & strPointId & """>")
-                        sbEnter.Append("    <Name>" & strName & "</Name>")
+                        sbEnter.Append("    <Name>" & System.Security.SecurityElement.Escape(strName) & "</Name>")
                         sbEnter.Append("    <MeasureItemId>" & strMeasureId & "</MeasureItemId>")
                         sbEnter.Append("    <Multiplier>" & strMultiplier & "</Multiplier>")
                         sbEnter.Append("    <NumDecimalPlace>" & strDecimal & "</NumDecimalPlace>")
