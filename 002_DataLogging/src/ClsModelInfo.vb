@@ -581,12 +581,12 @@ Public Class ClsModelInfo
                         ' bTag becomes True only after a SubItem passes every check. It is reset
                         ' for each Item, so every Item needs at least one valid SubItem.
                         bTag = False
-                        Dim configTagList As New List(Of String)
-                        configTagList.AddRange(New String() {C_CONFIGITEMS_NAME _
-                                                           , C_CONFIGITEMS_REGADR _
-                                                           , C_CONFIGITEMS_REGLEN _
-                                                           , C_CONFIGITEMS_SETTYPE})
                         For j As Integer = 0 To alConfigSubItemIdList.Count - 1
+                            Dim configTagList As New List(Of String)
+                            configTagList.AddRange(New String() {C_CONFIGITEMS_NAME _
+                                                               , C_CONFIGITEMS_REGADR _
+                                                               , C_CONFIGITEMS_REGLEN _
+                                                               , C_CONFIGITEMS_SETTYPE})
                             bLoop = ChkConfigSubItemId(CType(alConfigSubItemIdList(j), String))
                             If Not bLoop Then
                                 Exit Function
