@@ -42,14 +42,14 @@ Module DataLogging
     <STAThread()> _
     Public Sub Main()
         Try
-            ' Every failure path exits with code 0, so the caller cannot tell a failed run from a
+            ' Every failure path exits with code 1, so the caller can tell a failed run from a
             ' successful one by the exit code.
-            If Not Initialize() Then Environment.Exit(0)
+            If Not Initialize() Then Environment.Exit(1)
 
-            If Not GetParameter() Then Environment.Exit(0)
+            If Not GetParameter() Then Environment.Exit(1)
 
             ' If the connection fails, no log file or last-result file is written.
-            If Not StartConnection() Then Environment.Exit(0)
+            If Not StartConnection() Then Environment.Exit(1)
 
             GetMeasureData()
 
@@ -57,15 +57,17 @@ Module DataLogging
             ' writing fails afterwards.
             EndConnection()
 
-            If Not ExportMeasureFile() Then Environment.Exit(0)
+            If Not ExportMeasureFile() Then Environment.Exit(1)
 
-            If Not ExportLastResultFIle() Then Environment.Exit(0)
+            If Not ExportLastResultFIle() Then Environment.Exit(1)
         Catch ex As Exception
-            ' The exception is swallowed. The connection is closed only if it was opened, and no
-            ' files are written.
+            ' The exception is reported on the error output. The connection is closed only if it
+            ' was opened, no files are written, and the process exits with code 1.
+            Console.Error.WriteLine(ex.ToString())
             If mConnecteResult Then
                 EndConnection()
             End If
+            Environment.Exit(1)
         End Try
     End Sub
 
@@ -243,7 +245,7 @@ Module DataLogging
                                         ' For a negative exponent, the decimal places are the
                                         ' digits after "." in the multiplier text. For example,
                                         ' "0.01" gives 2.
-                                        Dim split() As String = clsMeasuringData.Multiplier.Split(CChar("."))
+                                        Dim split() As String = clsMeasuringData.Multiplier.Split(CChar(Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator))
                                         If 1 < split.Length Then
                                             clsMeasuringData.NumDecimalPlace = split(1).Length.ToString
                                         Else
