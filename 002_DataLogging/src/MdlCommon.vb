@@ -191,9 +191,9 @@ Module MdlCommon
 
             '現在のディレクトリ取得
             Dim currentDir As String = ""
-            ' The task command is built from the current directory, so that must be the folder
-            ' holding DataLogging.exe.
-            currentDir = System.IO.Directory.GetCurrentDirectory()
+            ' The task command is built from the application's startup folder, which must be the
+            ' folder holding DataLogging.exe.
+            currentDir = Application.StartupPath
 
             Call SetProcessInfo(psi)
 
@@ -381,8 +381,20 @@ Module MdlCommon
                     ' happens only after the task was deleted.
                     Dim Procs() As Process = Process.GetProcessesByName(Path.GetFileNameWithoutExtension(C_ENAM_DATALOGGING))
                     For Each proc As Process In Procs
-                        myProcess = Process.GetProcessById(proc.Id)
-                        myProcess.Kill()
+                        myProcess = Nothing
+                        Try
+                            myProcess = Process.GetProcessById(proc.Id)
+                            myProcess.Kill()
+                        Catch ex As ArgumentException
+                            ' The process had already exited.
+                        Catch ex As InvalidOperationException
+                            ' The process had already exited.
+                        Catch ex As System.ComponentModel.Win32Exception
+                            ' The process was already terminating.
+                        Finally
+                            If Not IsNothing(myProcess) Then myProcess.Dispose()
+                            proc.Dispose()
+                        End Try
                     Next
                 End If
 
