@@ -22,7 +22,7 @@ Namespace My
                 Dim intLangResult As Integer = 2
                 Dim imgSplash As Image
                 Dim strConfigPath As String
-                Dim strCurrentDir As String = ""
+                Dim strExePath As String = ""
                 Dim strLanguageSetPath As String
                 Dim strLcid As String = ""
                 strLanguageSetPath = ""
@@ -36,8 +36,8 @@ Namespace My
                 gClsModelInfo = New ClsModelInfo()
                 gClsLanguage = New ClsLanguage()
 
-                strCurrentDir = My.Application.Info.DirectoryPath
-                strLanguageSetPath = Path.Combine(strCurrentDir, "Language.set")
+                strExePath = My.Application.Info.DirectoryPath
+                strLanguageSetPath = Path.Combine(strExePath, "Language.set")
                 ' Result 1 asks the user for a language and saves the choice. Result 2 falls back
                 ' to LCID "0409". Any other result keeps the LCID gClsLanguage already holds.
                 intLangResult = gClsLanguage.ReadFileData(strLanguageSetPath)
@@ -55,7 +55,7 @@ Namespace My
                 End If
                 strLcid = gClsLanguage.GetLCID()
 
-                strStringsPath = Path.Combine(strCurrentDir, "Language")
+                strStringsPath = Path.Combine(strExePath, "Language")
                 strStringsPath = Path.Combine(strStringsPath, strLcid)
                 strStringsPath = Path.Combine(strStringsPath, "Strings.dat")
                 blnResult = gClsStrings.ReadFileData(strStringsPath)
@@ -69,7 +69,7 @@ Namespace My
                     End
                 End If
 
-                strSplashPath = Path.Combine(strCurrentDir, "Language")
+                strSplashPath = Path.Combine(strExePath, "Language")
                 strSplashPath = Path.Combine(strSplashPath, strLcid)
                 strSplashPath = Path.Combine(strSplashPath, "Splash.png")
                 imgSplash = Nothing
@@ -101,12 +101,12 @@ Namespace My
                 ' DoEvents lets the marquee form paint before the blocking file reads that follow.
                 My.Application.DoEvents()
 
-                strModelsPath = Path.Combine(strCurrentDir, "Language")
+                strModelsPath = Path.Combine(strExePath, "Language")
                 strModelsPath = Path.Combine(strModelsPath, strLcid)
                 strModelsPath = Path.Combine(strModelsPath, "Models")
                 blnResult = gClsModelInfo.ReadFileData(strModelsPath)
 
-                strConfigPath = Path.Combine(strCurrentDir, "ConfigInfo.xml")
+                strConfigPath = Path.Combine(strExePath, "ConfigInfo.xml")
                 blnResult = gClsConfigInfo.ReadFileData(strConfigPath)
                 ' A failed configuration read shows a message, but start-up continues.
                 If Not blnResult Then
