@@ -111,22 +111,11 @@ Public Class ClsMeasuringData
         ' {a,b,c,d,e,f,g,h} adds a,c,e,g to firstValue and b,d,f,h to secondValue.
         tempReadingData = If(data.Length >= 8, New Double() {data(0), data(2), data(4), data(6)}, New Double() {data(0)})
 
-        If isInstantValueData = True Then
-            If data.Length >= 8 Then
-                tempReadingData = New Double() {data(0), data(2), data(4), data(6)}
-            Else
-                tempReadingData = New Double() {data(0)}
-            End If
-        End If
-
         Me.firstValue.AddRange(tempReadingData)
 
         Call countAndSet()
 
         tempReadingData = If(data.Length >= 8, New Double() {data(1), data(3), data(5), data(7)}, New Double() {data(1)})
-        If 8 > data.Length Then
-            tempReadingData = New Double() {data(1)}
-        End If
         Me.secondValue.AddRange(tempReadingData)
 
         Call countAndSet()

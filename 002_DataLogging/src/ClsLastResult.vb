@@ -98,7 +98,8 @@ Public Class ClsLastResult
         Try
 
             ' The file is read from the executable folder.
-            If Not System.IO.File.Exists(Path.Combine(My.Application.Info.DirectoryPath, C_FNAM_LASTRESULT)) Then
+            Dim strFile As String = Path.Combine(My.Application.Info.DirectoryPath, C_FNAM_LASTRESULT)
+            If Not System.IO.File.Exists(strFile) Then
                 Return 1
             Else
                 ' Rows from an earlier read are dropped first. A read that fails part way keeps
@@ -108,7 +109,7 @@ Public Class ClsLastResult
                 Dim strItems() As String
                 Dim dtmTime As DateTime
 
-                srLast = New StreamReader(Path.Combine(My.Application.Info.DirectoryPath, C_FNAM_LASTRESULT), Encoding.GetEncoding(C_FILE_ENCODING))
+                srLast = New StreamReader(strFile, Encoding.GetEncoding(C_FILE_ENCODING))
                 Do While srLast.EndOfStream = False
                     Dim strstrDataString As String = srLast.ReadLine
 

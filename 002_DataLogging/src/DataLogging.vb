@@ -243,8 +243,8 @@ Module DataLogging
                                         clsMeasuringData.NumDecimalPlace = "0"
                                     Else
                                         ' For a negative exponent, the decimal places are the
-                                        ' digits after "." in the multiplier text. For example,
-                                        ' "0.01" gives 2.
+                                        ' digits after the decimal separator in the multiplier
+                                        ' text. For example, "0.01" gives 2.
                                         Dim split() As String = clsMeasuringData.Multiplier.Split(CChar(Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator))
                                         If 1 < split.Length Then
                                             clsMeasuringData.NumDecimalPlace = split(1).Length.ToString
