@@ -173,6 +173,7 @@ Public Class ClsModelInfo
         ' unchanged.
         Dim strRet As Boolean = False
         Dim strModelName As String = ""
+        Dim arLater As New List(Of String)
         Try
 
             m_salModelInfo.Clear()
@@ -209,6 +210,8 @@ Public Class ClsModelInfo
                                 If (index >= 0) Then
                                     m_salModelInfo.RemoveAt(index)
                                 End If
+                                ' Checked once more after the loop, when a main model whose file comes later is loaded.
+                                arLater.Add(astrPath(i))
                             Else
                                 strRet = True
                             End If
@@ -218,6 +221,12 @@ Public Class ClsModelInfo
                     ' partly filled list.
                     Application.DoEvents()
                 Next i
+                For Each strLater As String In arLater
+                    strModelName = Path.GetFileNameWithoutExtension(strLater)
+                    If ReadFile(strModelName, strLater) AndAlso False = CheckFileData(strModelName) Then
+                        m_salModelInfo.Remove(strModelName)
+                    End If
+                Next
             End If
         Catch ex As Exception
             strRet = False
@@ -541,9 +550,8 @@ Public Class ClsModelInfo
                         Exit Function
                     End If
                     ' Each referenced ModelCode must already be in m_salModelInfo. Files are
-                    ' checked as they load, and Directory.GetFiles does not guarantee an
-                    ' order. A referenced file that is listed later is therefore not yet
-                    ' present, and the referring model is dropped.
+                    ' checked as they load, so a referenced file that is listed later is not
+                    ' yet present; ReadFileData checks the referring model again after the rest.
                     bLock = ChkMainUnitItems(strModelCode)
                     If (False = bLock) Then
                         Exit Function

@@ -38,6 +38,8 @@ Public Class ChecksTests
                 "<ModelInfo UnitType=""1""><MainUnitItems><Item id=""1""><ModelCode>00A0</ModelCode><SubFront>0</SubFront></Item></MainUnitItems>" & _
                 "<CircuitInfo><CircuitNum>1</CircuitNum><OffsetValue>10</OffsetValue></CircuitInfo>"))
         Next
+        ' A sub-unit listed before the main model it names.
+        File.Copy(Path.Combine(strModels, "00A1.xml"), Path.Combine(strModels, "0050.xml"))
         File.WriteAllText(Path.Combine(strModels, "00B0.xml"), ProgramFolder.C_MODEL_0001.Replace("<MultiplierId>1</MultiplierId>", "<MultiplierId>2</MultiplierId>"))
         File.WriteAllText(Path.Combine(strModels, "00B1.xml"), ProgramFolder.C_MODEL_0001.Replace("<ConfigItems>", "<ConfigItemz>").Replace("</ConfigItems>", "</ConfigItemz>"))
         File.WriteAllText(Path.Combine(strModels, "00B2.xml"), ProgramFolder.C_MODEL_0001.Replace("<RegisterAddress>100<", "<RegisterAddress>65536<"))
@@ -49,7 +51,7 @@ Public Class ChecksTests
         Dim clsModels As New ClsModelInfo()
         clsModels.ReadFileData(strModels)
 
-        Assert.Equal({"0001", "00A0", "00A1", "00A2", "00A3", "00A4", "00A5", "00A6", "00A7", "00A8", "00A9", "00C0"}, _
+        Assert.Equal({"0001", "0050", "00A0", "00A1", "00A2", "00A3", "00A4", "00A5", "00A6", "00A7", "00A8", "00A9", "00C0"}, _
                      clsModels.GetModels().Cast(Of String()).Select(Function(m) m(0)))
     End Sub
 
