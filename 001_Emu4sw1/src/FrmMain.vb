@@ -478,10 +478,9 @@ Public Class FrmMain
             mConnecteResult = False
 
         Catch ex As Exception
-
+            Return (False)
         End Try
 
-        ' True is returned even when an exception cut the setup short.
         Return (True)
 
     End Function
